@@ -1,6 +1,6 @@
 Imports AspenTech.EDR.Drawing
 
-Partial Public Module Drawings
+Partial Module Drawings
 #Region "Module Level Variables"
     '*
     '**********************************************************************************

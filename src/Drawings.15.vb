@@ -16,7 +16,7 @@ Partial Module Drawings
 
 #Region " Plenum "
 
-    Private Sub sb_IPlenum(ByRef Drawing As DORLAZADrawUtils.EDRDraw, ByRef Dataset As Dataset)
+    Private Sub sb_IPlenum(ByRef Drawing As ATVDrawUtils.EDRDraw, ByRef Dataset As Dataset)
 
         Dim Pi As Single
         Dim XdPlWid As Single
@@ -142,7 +142,7 @@ Partial Module Drawings
 
 #Region " Nozzles "
 
-    Private Sub sb_INozzles(ByRef Drawing As DORLAZADrawUtils.EDRDraw, ByRef Dataset As Dataset)
+    Private Sub sb_INozzles(ByRef Drawing As ATVDrawUtils.EDRDraw, ByRef Dataset As Dataset)
 
         Dim PI As Single
         'Variables used in redraw:
@@ -303,7 +303,7 @@ Partial Module Drawings
     ''' This needs sb_IBundle first for the bundle corners, fYdBnH, fZdTuY and fZdTuZ. sb_INozzles
     ''' reads the corners set here.
     ''' </summary>
-    Private Sub sb_IHeaders(ByRef Drawing As DORLAZADrawUtils.EDRDraw, ByRef Dataset As Dataset)
+    Private Sub sb_IHeaders(ByRef Drawing As ATVDrawUtils.EDRDraw, ByRef Dataset As Dataset)
 
         '''''''''''''''''''''''''''''''''
         ' Variables used in redraw:
@@ -440,7 +440,7 @@ Partial Module Drawings
     ''' indices are at the left X and even at the right; 1 and 2 are near bottom, 3 and 4 far
     ''' bottom, 5 and 6 near top, 7 and 8 far top.
     ''' </summary>
-    Private Sub sb_IBundle(ByRef Drawing As DORLAZADrawUtils.EDRDraw, ByRef Dataset As Dataset)
+    Private Sub sb_IBundle(ByRef Drawing As ATVDrawUtils.EDRDraw, ByRef Dataset As Dataset)
 
         'NOTE::: For Pitched tubes, put tubes in such a way that the _
         'first tube in the first row is at the bottom left corner.

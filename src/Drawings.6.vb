@@ -15,10 +15,10 @@ Partial Module Drawings
     ''' <param name="i">the fan number</param>
     Private Sub sb_FFanMCoords(ByRef Drawing As ATVDrawUtils.EDRDraw,
                                ByRef Dataset As Dataset,
-                               ByRef sView,
-                               ByRef Xo,
-                               ByRef Yo,
-                               ByRef i)
+                               ByRef sView As Object,
+                               ByRef Xo As Object,
+                               ByRef Yo As Object,
+                               ByRef i As Object)
         Dim MotorAngle As Single
         Dim VO, SO
         Dim Ym As Single
