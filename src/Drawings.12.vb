@@ -234,7 +234,7 @@ Partial Module Drawings
             iT2 = iT2 + 10
         End If
         If System.Math.Abs(fXcUnMx - fXcUnMn) < 200 Then
-            iL2 = iT2 + 10
+            iL2 = iL2 + 10
         End If
         If Dataset.NumberOfInletNozzles < Dataset.NumberOfOutletNozzles Then
             iNMaxNz = Dataset.NumberOfOutletNozzles

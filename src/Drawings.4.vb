@@ -507,6 +507,7 @@ Partial Module Drawings
                         .DXFTextRot = fAnTu1 * 180.0! / PI
                     Else
                         Font100 = .CharSize(CShort(fDlDmUn * 0.6), CShort(fAnTu1 * 180.0! / PI))
+                        .ObjectSelect(Font100)
                     End If
                     ' Slope in tenths of a degree, then divided by 10. Example: 0.0349 rad gives
                     ' 19.99 + 0.5, so 2.0 deg.
