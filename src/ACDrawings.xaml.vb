@@ -1707,6 +1707,7 @@ Partial Public Class ACDrawings
             'Close metafile and create placeable metafile
             iFile = Drawing.CloseFile()
             ghmf = iFile
+            ACDrawings_Paint(Me, New System.EventArgs())
             Diagram.AutoRedraw = True
             ' OldAspectRatio is recorded only after the file is closed. The print paths divide by
             ' it, so they need a completed Display first.
