@@ -9,12 +9,10 @@ Namespace ATVDrawUtils
 
         Public Const PS_DASHDOT As Short = 3
 
-        Private ReadOnly mBox As DrawingBox
         Private mLastHandle As Integer
-        Private mFileName As String
 
+        ''' <summary>The library draws onto box; this stand-in draws nothing.</summary>
         Public Sub New(ByVal box As DrawingBox)
-            mBox = box
         End Sub
 
         ''' <summary>Non-zero while drawing goes to a DXF file.</summary>
@@ -30,15 +28,13 @@ Namespace ATVDrawUtils
             Return mLastHandle
         End Function
 
-        ''' <summary>Starts a picture, kept in memory or written to fileName, and returns its handle.</summary>
+        ''' <summary>Starts a picture, in memory or in fileName (this stand-in writes none), and returns its handle.</summary>
         Public Function CreateFile(Optional ByVal fileName As String = "") As Integer
-            mFileName = fileName
             Return NewHandle()
         End Function
 
         ''' <summary>Ends the picture and returns the handle of the finished picture.</summary>
         Public Function CloseFile() As Integer
-            mFileName = ""
             Return NewHandle()
         End Function
 
