@@ -1859,8 +1859,8 @@ Partial Public Class ACDrawings
         Dim PI As Single
 
         ' Angles are kept in radians, so the 30 degree layout angle is stored as 30 * PI / 180,
-        ' about 0.5238 with this PI.
-        PI = 3.142857
+        ' about 0.5236.
+        PI = CSng(Math.PI)
 
         m_HeightOfBundleAboveGround = 0
 

@@ -318,7 +318,7 @@ Partial Module Drawings
             For k = 0 To iNWrFa(2)
               .DrawLine(baseX, baseY, baseX, baseY + Dataset.RailingHeight)
               baseX = baseX + posWidth
-              baseY = fYcSf1 + fDfYcWwBy(1)
+              baseY = fYcSf1 + fDfYcWwFa(1)
             Next k
 
             .DrawLine(fZcSf1 + fDfZcWwBy(4), fYcSf1 + fDfYcWwFa(4) + Dataset.RailingHeight / 2, fZcSf1 + fDfZcWwFa(4), fYcSf1 + fDfYcWwFa(4) + Dataset.RailingHeight / 2)

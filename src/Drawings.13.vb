@@ -355,10 +355,18 @@ Partial Module Drawings
                 ' walkway. Run 1 goes from the fan walkway start to the bay walkway's near edge
                 ' and run 2 from its far edge to the fan walkway end. This needs fDfZcWwBy from
                 ' the block above in this same call.
+                ' A run is negative when the bay walkway reaches past the fan walkway end. As for
+                ' the bay runs, the count is held at 1 or more so the division never divides by zero.
                 iNWrFa(1) = CShort(Int((fDfZcWwBy(1) - fDfZcWwFa(1)) / Dataset.MaxRailingPostSpacing) + 1)
+                If iNWrFa(1) < 1 Then
+                    iNWrFa(1) = 1
+                End If
                 fZdWwFaWr(1) = (fDfZcWwBy(1) - fDfZcWwFa(1)) / iNWrFa(1)
 
                 iNWrFa(2) = CShort(Int((fDfZcWwFa(3) - fDfZcWwBy(3)) / Dataset.MaxRailingPostSpacing) + 1)
+                If iNWrFa(2) < 1 Then
+                    iNWrFa(2) = 1
+                End If
                 fZdWwFaWr(2) = (fDfZcWwFa(3) - fDfZcWwBy(3)) / iNWrFa(2)
             End If
         End If

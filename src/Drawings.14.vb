@@ -398,9 +398,9 @@ Partial Module Drawings
 						fDfYcFm(i, 2) = fDfYcFm(i, 1) - Dataset.FanMotorShaftLength
 						fDfYcFm(i, 3) = fDfYcFm(i, 2) - Dataset.FanMotorLength
 					Case 1
-						' Here only fans before the last use FanMotorAngle0. The last fan,
-						' including a single fan, uses FanMotorAngle1.
-						If i < Dataset.NumberOfFansPerBay Then
+						' As for point 1 and in sb_FFanMCoords, a single fan also uses
+						' FanMotorAngle0.
+						If i = 1 Or i < Dataset.NumberOfFansPerBay Then
 							fDfXcFm(i, 2) = fDfXcFm(i, 1) + Dataset.FanMotorShaftLength * Cos(Dataset.FanMotorAngle0)
 							fDfXcFm(i, 3) = fDfXcFm(i, 2) + Dataset.FanMotorLength * Cos(Dataset.FanMotorAngle0)
 							fDfZcFm(i, 2) = fDfZcFm(i, 1) + Dataset.FanMotorShaftLength * Sin(Dataset.FanMotorAngle0)
@@ -521,7 +521,8 @@ Partial Module Drawings
 			Next i
 			fDfYcFe(4) = (fDfYcPn(1) + fDfYcPn(4)) / 2
 			fRrFe(4) = Dataset.FanDiameter / 2
-			' Ring 3 lies one ring depth below ring 4, with the same radius.
+			' Ring 3 lies RatioFanRingToPlenum of a ring depth below ring 4, with the same radius.
+			' The ring runs one depth up from ring 3, so its middle is the fan centre set above.
 			fDfYcFe(3) = fDfYcFe(4) - Dataset.FanRingToDiameterRatio * Dataset.FanDiameter * Dataset.RatioFanRingToPlenum
 			fRrFe(3) = Dataset.FanDiameter / 2
 			' For type 4 with diameter 3000, ring 2 is 450 below ring 3 with radius 1500 + 450 =

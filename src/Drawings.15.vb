@@ -186,7 +186,7 @@ Partial Module Drawings
         Dim Sketch As String
         Dim Heading As String
 
-        PI = 22 / 7
+        PI = CSng(Math.PI)
 
         ' Only X in slots 1 to 5 is cleared, so nozzles from an earlier call with more nozzles do
         ' not remain. Y and Z are not cleared.

@@ -104,7 +104,7 @@ Partial Module Drawings
 			TempLeft = TempLeft + varColwidth
 			If j = 3 Or j = 7 Then
 			Else
-				Drawing.DrawLine(TempLeft, Margin, TempLeft, RowHeight * 4 + tableBottomYCoord)
+				Drawing.DrawLine(TempLeft, tableBottomYCoord, TempLeft, RowHeight * 4 + tableBottomYCoord)
 			End If
 			' nf is the left edge of column j. Headings are centred at nf plus half a column, and
 			' "Description" at nf plus a whole column, which is the middle of its two-column span.

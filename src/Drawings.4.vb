@@ -14,7 +14,7 @@ Partial Module Drawings
         Dim nRed As Short
         Dim sTxt As String
         Dim Fact As Single
-        Dim PI As Single = 3.142857!
+        Dim PI As Single = CSng(Math.PI)
         Dim OvrPen As Integer
         Dim OldFont As Integer, Font100 As Integer
 
@@ -510,7 +510,7 @@ Partial Module Drawings
                         .ObjectSelect(Font100)
                     End If
                     ' Slope in tenths of a degree, then divided by 10. Example: 0.0349 rad gives
-                    ' 19.99 + 0.5, so 2.0 deg.
+                    ' about 20 + 0.5, so 2.0 deg.
                     sTxt = "Bundle slope = " + CType(Int(1800.0! * fAnTu1 / PI + 0.5) / 10.0, String) + " deg"
                     ' Label width is estimated at 0.33 unit per character plus one. If the
                     ' dimension line is longer, arrows and text go inside; otherwise arrows point

@@ -64,11 +64,11 @@ Partial Module Drawings
 
                 fXc(0) = fXcSf1 + fDfXcFa(1) - fRrFe(3)
                 fYc(0) = fYcSf1 + fDfYcFe(3)
-                fXc(1) = fXcSf1 + fDfXcFa(1) - fRrFe(3)
+                fXc(1) = fXcSf1 + fDfXcFa(1) - fRrFe(4)
                 fYc(1) = fYcSf1 + fDfYcFe(4)
                 fXc(2) = fXcSf1 + fDfXcFa(1) + fRrFe(4)
                 fYc(2) = fYcSf1 + fDfYcFe(4)
-                fXc(3) = fXcSf1 + fDfXcFa(1) + fRrFe(4)
+                fXc(3) = fXcSf1 + fDfXcFa(1) + fRrFe(3)
                 fYc(3) = fYcSf1 + fDfYcFe(3)
                 Drawing.DrawPolygon(4, fXc, fYc)
 
