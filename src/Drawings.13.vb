@@ -355,8 +355,8 @@ Partial Module Drawings
                 ' walkway. Run 1 goes from the fan walkway start to the bay walkway's near edge
                 ' and run 2 from its far edge to the fan walkway end. This needs fDfZcWwBy from
                 ' the block above in this same call.
-                ' A run is negative when the bay walkway reaches past the fan walkway end. As for
-                ' the bay runs, the count is held at 1 or more so the division never divides by zero.
+                ' A run is negative when the bay walkway reaches past the fan walkway end. As
+                ' for the bay runs, the count is held at 1 or more, so nothing divides by zero.
                 iNWrFa(1) = CShort(Int((fDfZcWwBy(1) - fDfZcWwFa(1)) / Dataset.MaxRailingPostSpacing) + 1)
                 If iNWrFa(1) < 1 Then
                     iNWrFa(1) = 1
