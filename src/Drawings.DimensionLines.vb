@@ -172,11 +172,11 @@ Partial Module Drawings
     'Draw a filled arrowhead
     Private Sub sb_FArrow(ByRef Drawing As EDRDraw, ByRef iDir As Short,
                           ByRef fX As Single, ByRef fY As Single, ByRef fAn As Single)
-        Dim fX1(2), fY1(2), fAngle As Single, fNewBrush As Integer, ic As Integer
+        Dim fX1(2), fY1(2), fPi As Single, fNewBrush As Integer, ic As Integer
 
         'Arrow at a given location with possible rotation by fAn
 
-        fAngle = 3.142857
+        fPi = 3.142857
 
         With Drawing
             ' The tip is at (fX, fY); the arrow is fDlDmUn/3 long and fDlDmUn/6 wide. iDir 0
@@ -201,7 +201,7 @@ Partial Module Drawings
             End Select
 
             ' Rotations under half a degree are ignored. The two base corners turn about the tip.
-            If Abs(fAn * 180.0# / fAngle) > 0.5 Then
+            If Abs(fAn * 180.0# / fPi) > 0.5 Then
                 For ic = 1 To 2
                     fX1(ic) = fX1(ic) - fX1(0)
                     fY1(ic) = fY1(ic) - fY1(0)
@@ -224,9 +224,9 @@ Partial Module Drawings
     'Rotate coordinate system coord values by the passed angle
     Private Sub sb_FRotateCoords(ByRef fX As Object, ByRef fY As Object, ByRef fAn As Object)
         Dim fFi, fLIJ As Single
-        Dim fAngle As Single
+        Dim fPi As Single
 
-        fAngle = 3.142857
+        fPi = 3.142857
 
         ' The origin has no angle, so it is returned unchanged.
         If fX = 0 And fY = 0 Then Exit Sub
@@ -237,16 +237,16 @@ Partial Module Drawings
         If fY = 0 And fX > 0 Then
             fFi = 0.0#
         ElseIf fY = 0 And fX < 0 Then
-            fFi = fAngle
+            fFi = fPi
         ElseIf fY > 0 And fX = 0 Then
-            fFi = CSng(fAngle / 2.0#)
+            fFi = CSng(fPi / 2.0#)
         ElseIf fY < 0 And fX = 0 Then
-            fFi = CSng(3.0# * fAngle / 2.0#)
+            fFi = CSng(3.0# * fPi / 2.0#)
         Else
             ' Atan only covers -90 to 90 degrees, so points with X below zero are shifted half a
             ' turn.
             If fX < 0 Then
-                fFi = CSng(Atan(fY / fX) + fAngle)
+                fFi = CSng(Atan(fY / fX) + fPi)
             Else
                 fFi = CSng(Atan(fY / fX))
             End If

@@ -24,9 +24,9 @@ Partial Module Drawings
         Dim Ym As Single
         Dim ps
         Dim j As Short
-        ' 22/7 is about 3.1429, so each limit below of the form deg * pi_div_2 / 180 is that many
+        ' 22/7 is about 3.1429, so each limit below of the form deg * fPi / 180 is that many
         ' degrees in radians; 1.5 gives about 0.0262.
-        Dim pi_div_2 As Single = 22 / 7
+        Dim fPi As Single = 22 / 7
         Dim HubTip(2, 14), YHubTip(2, 14) As Single
 
         ' Fan 1 and fans numbered below NumberOfFansPerBay take FanMotorAngle0; all others take
@@ -107,8 +107,8 @@ Partial Module Drawings
                     VO = 1
                     ' Within 1.5 degrees of 0 or 180 the shaft is treated as lying along X and is
                     ' drawn unrotated. Near 180 it is mirrored through VO = -1.
-                    If MotorAngle < 1.5 * pi_div_2 / 180 Or MotorAngle > 358.5 * pi_div_2 / 180 Or (MotorAngle > 178.5 * pi_div_2 / 180 And MotorAngle < 181.5 * pi_div_2 / 180) Then
-                        If MotorAngle > 178.5 * pi_div_2 / 180 And MotorAngle < 181.5 * pi_div_2 / 180 Then VO = -1
+                    If MotorAngle < 1.5 * fPi / 180 Or MotorAngle > 358.5 * fPi / 180 Or (MotorAngle > 178.5 * fPi / 180 And MotorAngle < 181.5 * fPi / 180) Then
+                        If MotorAngle > 178.5 * fPi / 180 And MotorAngle < 181.5 * fPi / 180 Then VO = -1
                         For ps = 0 To 2
                             For j = 1 To 14
                                 HubTip(ps, j) = VO * HubTip(ps, j) + fDfXcFm(i, 1) + Xo
@@ -145,7 +145,7 @@ Partial Module Drawings
                         Next j
                     Next ps
                     ' Angles of 0.5 degrees or less are drawn unrotated.
-                    If MotorAngle > 0.5 * pi_div_2 / 180 Then
+                    If MotorAngle > 0.5 * fPi / 180 Then
                         For ps = 0 To 2
                             For j = 1 To 14
                                 sb_FRotateCoords(HubTip(ps, j), YHubTip(ps, j), MotorAngle)
@@ -180,8 +180,8 @@ Partial Module Drawings
                     VO = 1
                     ' Within 1.5 degrees of 90 or 270 the shaft is treated as lying along Z. Near
                     ' 270 it is mirrored.
-                    If (MotorAngle > 88.5 * pi_div_2 / 180 And MotorAngle < 91.5 * pi_div_2 / 180) Or (MotorAngle > 268.5 * pi_div_2 / 180 And MotorAngle < 271.5 * pi_div_2 / 180) Then
-                        If MotorAngle > 268.5 * pi_div_2 / 180 And MotorAngle < 271.5 * pi_div_2 / 180 Then VO = -1
+                    If (MotorAngle > 88.5 * fPi / 180 And MotorAngle < 91.5 * fPi / 180) Or (MotorAngle > 268.5 * fPi / 180 And MotorAngle < 271.5 * fPi / 180) Then
+                        If MotorAngle > 268.5 * fPi / 180 And MotorAngle < 271.5 * fPi / 180 Then VO = -1
                         For ps = 0 To 2
                             For j = 1 To 14
                                 HubTip(ps, j) = VO * HubTip(ps, j) + fDfZcFm(i, 1) + Xo
@@ -193,10 +193,10 @@ Partial Module Drawings
                         ' The angle is moved back a quarter turn, wrapping below one quarter, so
                         ' the cosine projects onto Z rather than X. For example, 0.5 becomes about
                         ' 5.214.
-                        If MotorAngle < pi_div_2 / 2 Then
-                            MotorAngle = MotorAngle + 3 * pi_div_2 / 2
+                        If MotorAngle < fPi / 2 Then
+                            MotorAngle = MotorAngle + 3 * fPi / 2
                         Else
-                            MotorAngle = MotorAngle - pi_div_2 / 2
+                            MotorAngle = MotorAngle - fPi / 2
                         End If
                         For ps = 0 To 2
                             For j = 1 To 14

@@ -12,10 +12,10 @@ Partial Module Drawings
     Private Sub sb_FNbox(ByRef Drawing As EDRDraw, ByRef Dataset As Dataset, ByRef sView As Object, ByRef sEqp As Object, ByRef iI As Object, ByRef iK As Object, ByRef fDi As Object, ByRef lCl As Integer)
         Dim sCl As Integer
         Dim lPe As Long
-        Dim i As Single
-        ' 22/7 stands in for pi, so angle limits such as 0.7 * i / 180 are degrees turned into
+        Dim fPi As Single
+        ' 22/7 stands in for pi, so angle limits such as 0.7 * fPi / 180 are degrees turned into
         ' radians (0.7 degrees is about 0.0122).
-        i = 22 / 7
+        fPi = 22 / 7
 
         ' The brush is created here and deleted at the end. The pen is a shared handle and is
         ' never deleted in this routine.
@@ -41,14 +41,14 @@ Partial Module Drawings
                         ' The first segment is cut by the tube angle alone. Its end line shows in
                         ' top view only when that angle is within 0.7 degrees of zero.
                         If iI = 1 Then
-                            If fAnTu1 > -0.7 * i / 180 And fAnTu1 < 0.7 * i / 180 Then
+                            If fAnTu1 > -0.7 * fPi / 180 And fAnTu1 < 0.7 * fPi / 180 Then
                                 .DrawLine(fXcSf1 + fDfXcNzI(iK) - fDi / 2, fYcSf1 + fDfYcNzI(iI), fXcSf1 + fDfXcNzI(iK) + fDi / 2, fYcSf1 + fDfYcNzI(iI))
                             End If
                         Else
                             ' Later segments show both end lines only when tube angle plus nozzle
                             ' orientation is within 0.7 degrees of +90. The outlet test below uses
                             ' -90 instead.
-                            If fAnTu1 + Dataset.InletNozzleOrientation > 89.3 * i / 180 And fAnTu1 + Dataset.InletNozzleOrientation < 90.7 * i / 180 Then
+                            If fAnTu1 + Dataset.InletNozzleOrientation > 89.3 * fPi / 180 And fAnTu1 + Dataset.InletNozzleOrientation < 90.7 * fPi / 180 Then
                                 .DrawLine(fXcSf1 + fDfXcNzI(iK) - fDi / 2, fYcSf1 + fDfYcNzI(iI), fXcSf1 + fDfXcNzI(iK) + fDi / 2, fYcSf1 + fDfYcNzI(iI))
                                 .DrawLine(fXcSf1 + fDfXcNzI(iK) - fDi / 2, fYcSf1 + fDfYcNzI(iI + 1), fXcSf1 + fDfXcNzI(iK) + fDi / 2, fYcSf1 + fDfYcNzI(iI + 1))
                             End If
@@ -60,11 +60,11 @@ Partial Module Drawings
                         .DrawLine(fXcSf1 + fDfXcNzO(iK) - fDi / 2, fYcSf1 + fDfYcNzO(iI), fXcSf1 + fDfXcNzO(iK) - fDi / 2, fYcSf1 + fDfYcNzO(iI + 1))
                         .DrawLine(fXcSf1 + fDfXcNzO(iK) + fDi / 2, fYcSf1 + fDfYcNzO(iI), fXcSf1 + fDfXcNzO(iK) + fDi / 2, fYcSf1 + fDfYcNzO(iI + 1))
                         If iI = 1 Then
-                            If fAnTu1 > -0.7 * i / 180 And fAnTu1 < 0.7 * i / 180 Then
+                            If fAnTu1 > -0.7 * fPi / 180 And fAnTu1 < 0.7 * fPi / 180 Then
                                 .DrawLine(fXcSf1 + fDfXcNzO(iK) - fDi / 2, fYcSf1 + fDfYcNzO(iI), fXcSf1 + fDfXcNzO(iK) + fDi / 2, fYcSf1 + fDfYcNzO(iI))
                             End If
                         Else
-                            If fAnTu1 + Dataset.OutletNozzleOrientation < -89.3 * i / 180 And fAnTu1 + Dataset.OutletNozzleOrientation > -90.7 * i / 180 Then
+                            If fAnTu1 + Dataset.OutletNozzleOrientation < -89.3 * fPi / 180 And fAnTu1 + Dataset.OutletNozzleOrientation > -90.7 * fPi / 180 Then
                                 .DrawLine(fXcSf1 + fDfXcNzO(iK) - fDi / 2, fYcSf1 + fDfYcNzO(iI), fXcSf1 + fDfXcNzO(iK) + fDi / 2, fYcSf1 + fDfYcNzO(iI))
                                 .DrawLine(fXcSf1 + fDfXcNzO(iK) - fDi / 2, fYcSf1 + fDfYcNzO(iI + 1), fXcSf1 + fDfXcNzO(iK) + fDi / 2, fYcSf1 + fDfYcNzO(iI + 1))
                             End If

@@ -10,8 +10,8 @@ Partial Module Drawings
 
         Dim hBr As Integer
         Dim hNw As Integer
-        Dim x As Single
-        x = 3.142857
+        Dim fPi As Single
+        fPi = 3.142857
 
         Dim o As EDRDraw : o = Drawing
         hBr = o.BrushCreate(lCl)
@@ -29,10 +29,10 @@ Partial Module Drawings
             Case "XY"
                 If sEqp = "NzI" Then
                     If iI = 1 Then
-                        ' Within 0.7 of zero tilt (x / 180 scales a degree value) the ellipse's
+                        ' Within 0.7 of zero tilt (fPi / 180 scales a degree value) the ellipse's
                         ' minor axis fDi/2*Sin would almost vanish, so a flat line of width fDi is
                         ' drawn instead.
-                        If fAnTu1 > -0.7 * x / 180 And fAnTu1 < 0.7 * x / 180 Then
+                        If fAnTu1 > -0.7 * fPi / 180 And fAnTu1 < 0.7 * fPi / 180 Then
                             ' X offsets are indexed by iK and Y or Z offsets by iI, so both arrays
                             ' must cover the bay and bundle counts.
                             o.DrawLine((fXcSf1 + fDfXcNzI(iK)) - fDi / 2, fYcSf1 + fDfYcNzI(iI), (fXcSf1 + fDfXcNzI(iK)) + fDi / 2, fYcSf1 + fDfYcNzI(iI))
@@ -42,7 +42,7 @@ Partial Module Drawings
                     Else
                         ' Here the minor axis uses Cos, which nearly vanishes close to 90, so that
                         ' band is drawn as a line.
-                        If (fAnTu1 + Dataset.InletNozzleOrientation) > 89.3 * x / 180 And (fAnTu1 + Dataset.InletNozzleOrientation) < 90.7 * x / 180 Then
+                        If (fAnTu1 + Dataset.InletNozzleOrientation) > 89.3 * fPi / 180 And (fAnTu1 + Dataset.InletNozzleOrientation) < 90.7 * fPi / 180 Then
                             o.DrawLine((fXcSf1 + fDfXcNzI(iK)) - fDi / 2, fYcSf1 + fDfYcNzI(iI), (fXcSf1 + fDfXcNzI(iK)) + fDi / 2, fYcSf1 + fDfYcNzI(iI))
                         Else
                             o.DrawEllipse(0, fDi / 2, fDi / 2 * Cos(fAnTu1 + Dataset.InletNozzleOrientation), 0, 360, fXcSf1 + fDfXcNzI(iK), fYcSf1 + fDfYcNzI(iI))
@@ -50,14 +50,14 @@ Partial Module Drawings
                     End If
                 Else
                     If iI = 1 Then
-                        If fAnTu1 > -0.7 * x / 180 And fAnTu1 < 0.7 * x / 180 Then
+                        If fAnTu1 > -0.7 * fPi / 180 And fAnTu1 < 0.7 * fPi / 180 Then
                             o.DrawLine((fXcSf1 + fDfXcNzO(iK)) - fDi / 2, fYcSf1 + fDfYcNzO(iI), (fXcSf1 + fDfXcNzO(iK)) + fDi / 2, fYcSf1 + fDfYcNzO(iI))
                         Else
                             o.DrawEllipse(0, fDi / 2, fDi / 2 * Sin(fAnTu1), 0, 360, fXcSf1 + fDfXcNzO(iK), fYcSf1 + fDfYcNzO(iI))
                         End If
                     Else
                         ' The outlet nozzle tests the band around -90 instead of +90.
-                        If (fAnTu1 + Dataset.OutletNozzleOrientation) < -89.3 * x / 180 And (fAnTu1 + Dataset.OutletNozzleOrientation) > -90.7 * x / 180 Then
+                        If (fAnTu1 + Dataset.OutletNozzleOrientation) < -89.3 * fPi / 180 And (fAnTu1 + Dataset.OutletNozzleOrientation) > -90.7 * fPi / 180 Then
                             o.DrawLine((fXcSf1 + fDfXcNzO(iK)) - fDi / 2, fYcSf1 + fDfYcNzO(iI), (fXcSf1 + fDfXcNzO(iK)) + fDi / 2, fYcSf1 + fDfYcNzO(iI))
                         Else
                             o.DrawEllipse(0, fDi / 2, fDi / 2 * Cos(fAnTu1 + Dataset.OutletNozzleOrientation), 0, 360, fXcSf1 + fDfXcNzO(iK), fYcSf1 + fDfYcNzO(iI))
@@ -92,8 +92,8 @@ Partial Module Drawings
         Dim iI As Short
         Dim iK As Short
 
-        Dim x As Single
-        x = 3.142857
+        Dim fPi As Single
+        fPi = 3.142857
         Dim iMxI As Short
         Dim iMxK As Short
         Select Case sView
@@ -112,10 +112,10 @@ Partial Module Drawings
                             ' Tilt outside ±0.1 degrees adds a further box, with a different range
                             ' and colour for negative and positive tilt; within the band only the
                             ' lClHdS box is drawn.
-                            If fAnTu1 < -0.1 * x / 180 Then
+                            If fAnTu1 < -0.1 * fPi / 180 Then
                                 sb_Fbox(Drawing, Dataset, "XY", "HdI", 1, 6, lClHdS)
                                 sb_Fbox(Drawing, Dataset, "XY", "HdI", 1, 4, lClHdL)
-                            ElseIf fAnTu1 > 0.1 * x / 180 Then
+                            ElseIf fAnTu1 > 0.1 * fPi / 180 Then
                                 sb_Fbox(Drawing, Dataset, "XY", "HdI", 1, 6, lClHdS)
                                 sb_Fbox(Drawing, Dataset, "XY", "HdI", 5, 8, lClHdU)
                             Else
@@ -123,9 +123,9 @@ Partial Module Drawings
                             End If
                         ElseIf sEqp = "HdO" Then
                             ' Inside the ±0.1 band no outlet header box is drawn in this view.
-                            If fAnTu1 < -0.1 * x / 180 Then
+                            If fAnTu1 < -0.1 * fPi / 180 Then
                                 sb_Fbox(Drawing, Dataset, "XY", "HdO", 1, 4, lClHdL)
-                            ElseIf fAnTu1 > 0.1 * x / 180 Then
+                            ElseIf fAnTu1 > 0.1 * fPi / 180 Then
                                 sb_Fbox(Drawing, Dataset, "XY", "HdO", 5, 8, lClHdU)
                             End If
                         End If
@@ -148,18 +148,18 @@ Partial Module Drawings
                     For iI = 1 To iMxI
                         fXcSf1 = Dataset.OriginOffsetX + (iI - 1) * (fXdSfW + Dataset.BundleToBundleClearance) + (iK - 1) * (Dataset.NumberOfBundlesPerBay * (fXdSfW + Dataset.BundleToBundleClearance) - Dataset.BundleToBundleClearance + Dataset.BayToBayClearance)
                         If sEqp = "HdI" Then
-                            If fAnTu1 < -0.1 * x / 180 Then
+                            If fAnTu1 < -0.1 * fPi / 180 Then
                                 sb_Fbox(Drawing, Dataset, "XZ", "HdI", 5, 8, lClHdU)
                                 sb_Fbox(Drawing, Dataset, "XZ", "HdI", 1, 6, lClHdS)
-                            ElseIf fAnTu1 > 0.1 * x / 180 Then
+                            ElseIf fAnTu1 > 0.1 * fPi / 180 Then
                                 sb_Fbox(Drawing, Dataset, "XZ", "HdI", 5, 8, lClHdU)
                             Else
                                 sb_Fbox(Drawing, Dataset, "XZ", "HdI", 5, 8, lClHdU)
                             End If
                         ElseIf sEqp = "HdO" Then
-                            If fAnTu1 < -0.1 * x / 180 Then
+                            If fAnTu1 < -0.1 * fPi / 180 Then
                                 sb_Fbox(Drawing, Dataset, "XZ", "HdO", 5, 8, lClHdU)
-                            ElseIf fAnTu1 > 0.1 * x / 180 Then
+                            ElseIf fAnTu1 > 0.1 * fPi / 180 Then
                                 sb_Fbox(Drawing, Dataset, "XZ", "HdO", 5, 8, lClHdU)
                                 sb_Fbox(Drawing, Dataset, "XZ", "HdO", 3, 8, lClHdS)
                             Else

@@ -135,16 +135,16 @@ Partial Module Drawings
         mSimplifyDrawing = Dataset.SimplifyDrawing
         mCurrentUnit = 1
 
-        'fCTILST is constant, type Single
-        Dim fCTILST As Single
+        'fPi is constant, type Single
+        Dim fPi As Single
         Dim eXLeft As Single
         Dim eXRight As Single
         Dim eYBottom As Single
         Dim eYTop As Single
 
-        ' 3.142857 is used as pi here, so ((0.1 * fCTILST) / 180) is 0.1 degree in radians, about
+        ' 3.142857 is used as pi here, so ((0.1 * fPi) / 180) is 0.1 degree in radians, about
         ' 0.001746. Tilt angles below it count as level.
-        fCTILST = 3.142857
+        fPi = 3.142857
 
         'Set Ptr to Drawing object itself (to make code in converted code more readable)
         Dim Draw As EDRDraw
@@ -238,14 +238,14 @@ Partial Module Drawings
         ' Both tests here are strict, so an fAnTu1 exactly equal to the 0.1 degree threshold takes
         ' neither branch. The >= test further down still draws walkways and support first for that
         ' value.
-        If fAnTu1 < ((0.1 * fCTILST) / 180) Then
+        If fAnTu1 < ((0.1 * fPi) / 180) Then
             sb_MHeaders(Drawing, Dataset, "XY", "HdO")
 
             If PassSwitch = 1 Then
                 sb_MNozzles(Drawing, Dataset, "XY", "NzO")
             End If
 
-        ElseIf fAnTu1 > ((0.1 * fCTILST) / 180) Then
+        ElseIf fAnTu1 > ((0.1 * fPi) / 180) Then
 
             If PassSwitch = 1 Then
                 sb_MNozzles(Drawing, Dataset, "XY", "NzO")
@@ -257,7 +257,7 @@ Partial Module Drawings
         ' The call order decides which parts are drawn over which. With the tubes tilted by at
         ' least 0.1 degree, walkways and support go in before the bundle. Otherwise they go in
         ' after the plenum and fans.
-        If fAnTu1 >= ((0.1 * fCTILST) / 180) Then
+        If fAnTu1 >= ((0.1 * fPi) / 180) Then
 
             sb_MWalkWays(Drawing, Dataset, "XY", 2)
 
@@ -273,7 +273,7 @@ Partial Module Drawings
 
         '76071 Front elevation induced draft fan nozzles do not draw correctly
 
-        If Dataset.FanMotorAngle0 > fCTILST And Dataset.HorizontalFanShafts > Dataset.FanDiameter / 2 Then
+        If Dataset.FanMotorAngle0 > fPi And Dataset.HorizontalFanShafts > Dataset.FanDiameter / 2 Then
             sb_MFanEntry(Drawing, Dataset, "XY")
             'this gie fan and the motor(s)
             sb_MFanMotors(Drawing, Dataset, "XY")
@@ -283,14 +283,14 @@ Partial Module Drawings
             sb_MFanEntry(Drawing, Dataset, "XY")
         End If
 
-        If fAnTu1 < ((0.1 * fCTILST) / 180) Then
+        If fAnTu1 < ((0.1 * fPi) / 180) Then
 
             sb_MWalkWays(Drawing, Dataset, "XY", 2)
 
             sb_MSupport(Drawing, Dataset, "XY")
         End If
 
-        If fAnTu1 < ((0.1 * fCTILST) / 180) Then
+        If fAnTu1 < ((0.1 * fPi) / 180) Then
             sb_MNozzles(Drawing, Dataset, "XY", "NzI")
 
             sb_MHeaders(Drawing, Dataset, "XY", "HdI")
@@ -298,7 +298,7 @@ Partial Module Drawings
             If PassSwitch = 0 Then
                 sb_MNozzles(Drawing, Dataset, "XY", "NzO")
             End If
-        ElseIf fAnTu1 > ((0.1 * fCTILST) / 180) Then
+        ElseIf fAnTu1 > ((0.1 * fPi) / 180) Then
 
             If PassSwitch = 0 Then
                 sb_MNozzles(Drawing, Dataset, "XY", "NzO")
@@ -367,7 +367,7 @@ Partial Module Drawings
                               ByRef yTop As Single) As Integer
 
 
-        Dim fCTILST As Single
+        Dim fPi As Single
         Dim eXLeft As Single
         Dim eXRight As Single
         Dim eYBottom As Single
@@ -377,7 +377,7 @@ Partial Module Drawings
         mSimplifyDrawing = Dataset.SimplifyDrawing
         mCurrentUnit = 1
 
-        fCTILST = 3.142857
+        fPi = 3.142857
 
         ' Reset so every plan drawing starts with both switches at 0.
         iSwPr = 0
@@ -454,7 +454,7 @@ Partial Module Drawings
         ' In plan, the drawing order depends on the side frame angle alone, with a band of plus or
         ' minus 0.1 degree (0.001746 rad). Inside that band, outlet nozzles, headers, bundle and
         ' inlet parts are drawn in a fixed order, whatever OddPasses holds.
-        If fAnSf < ((-0.1 * fCTILST) / 180) Then
+        If fAnSf < ((-0.1 * fPi) / 180) Then
             ' OddPasses decides whether the outlet nozzles are drawn before or after the bundle.
             ' The two tilt directions mirror each other.
             If Dataset.OddPasses = True Then
@@ -472,7 +472,7 @@ Partial Module Drawings
             sb_MHeaders(Drawing, Dataset, "XZ", "HdI")
 
             sb_MNozzles(Drawing, Dataset, "XZ", "NzI")
-        ElseIf fAnSf > ((0.1 * fCTILST) / 180) Then
+        ElseIf fAnSf > ((0.1 * fPi) / 180) Then
 
             If Dataset.OddPasses = False Then
                 sb_MNozzles(Drawing, Dataset, "XZ", "NzO")
