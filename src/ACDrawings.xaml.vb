@@ -958,7 +958,7 @@ Partial Public Class ACDrawings
     ''' Valid indices are 0 to 25. ZOffsetOfFanFromPlenum outside that range throws
     ''' IndexOutOfRangeException.
     ''' </summary>
-    Private m_ZOffsetOfFanFromPlenum(25) As Single
+    Private m_ZOffsetOfFanFromPlenum(G_iFa) As Single
 
     Private m_FanRingToDiameterRatio As Single
 
@@ -1008,8 +1008,8 @@ Partial Public Class ACDrawings
     ''' Valid indices are 0 to 5 for both nozzle offset arrays. The indexed properties throw outside
     ''' that range.
     ''' </summary>
-    Private m_InletNozzleOffset(5) As Single
-    Private m_OutletNozzleOffset(5) As Single
+    Private m_InletNozzleOffset(G_iNz) As Single
+    Private m_OutletNozzleOffset(G_iNz) As Single
     Private m_InletNozzleOffsetToTubes As Single
     Private m_OutletNozzleOffsetToTubes As Single
     Private m_NumberOfInletNozzles As Short

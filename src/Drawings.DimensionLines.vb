@@ -148,7 +148,7 @@ Partial Module Drawings
                 'Label
                 fYpl1 = fXarr(2) - 7.0# / 10.0# * fDlDmUn
                 fXpl1 = (fYc1 + fYc2) / 2.0# - 0.17 * fDlDmUn * Len(fsTmp)
-                .WriteTextAlign(0, 0, fYpl1, fXpl1, fYpl1, fXpl1, fsTmp)
+                .WriteTextAlign(TA_LEFT, TA_TOP, fYpl1, fXpl1, fYpl1, fXpl1, fsTmp)
             Else
                 'Dimension line with arrowhead at one end, with extension and label
                 .DrawLine(fXarr(1), fYc1, fXarr(3), fYc1)
@@ -160,7 +160,7 @@ Partial Module Drawings
                 'Label
                 fYpl1 = fXarr(2) - 7.0# / 10.0# * fDlDmUn
                 fXpl1 = fYc1 - fDlDmUn * (0.5 + 0.3 * Len(fsTmp))
-                .WriteTextAlign(0, 0, fYpl1, fXpl1, fYpl1, fXpl1, fsTmp)
+                .WriteTextAlign(TA_LEFT, TA_TOP, fYpl1, fXpl1, fYpl1, fXpl1, fsTmp)
             End If
 
             If Not .DXF Then .ObjectDelete(Size)

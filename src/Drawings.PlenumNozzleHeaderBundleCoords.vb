@@ -190,7 +190,7 @@ Partial Module Drawings
 
         ' Only X in slots 1 to 5 is cleared, so nozzles from an earlier call with more nozzles do
         ' not remain. Y and Z are not cleared.
-        For I = 1 To 5
+        For I = 1 To G_iNz
             fDfXcNzI(I) = 0
             fDfXcNzO(I) = 0 'the nozzle X dimensions in the table are displayed as "rows"
         Next

@@ -28,7 +28,7 @@ Partial Module Drawings
 		Dim addVal As Short
 		Const Margin As Single = 5 'Margin offset in inches from the border lines
 		Dim RowNo As Short
-		Const FontHeight As Short = 14
+		Const RowCount As Short = 14
 		Dim fontSize As Short
 
 		fontSize = 12
@@ -77,11 +77,11 @@ Partial Module Drawings
 
 		Dim RowTextList As List(Of String) = ACDrawing.TitleHeadings
 		' create the rows
-		Dim RowHeight As Single = o / FontHeight
+		Dim RowHeight As Single = o / RowCount
 		' Cross lines are drawn only between rows 9 and 13 of the left half. Rows 1 to 8 hold the
 		' revision columns and row 14 is the table top.
-		For iRow = 1 To FontHeight
-			If iRow <> 14 Then
+		For iRow = 1 To RowCount
+			If iRow <> RowCount Then
 				If iRow < 9 Then 'For heading lines just draw lines accross
 				Else
 					Drawing.DrawLine(tableLeftXcoord, tableTopYCoord - RowHeight * iRow, tableLeftXcoord + i / 2, tableTopYCoord - RowHeight * iRow)
@@ -110,32 +110,32 @@ Partial Module Drawings
 			' "Description" at nf plus a whole column, which is the middle of its two-column span.
 			nf = TempLeft - varColwidth
 			If j = 1 Then
-				Drawing.WriteTextAlign(6, 0, nf + varColwidth / 2, RowHeight * 4 + tableBottomYCoord, nf + varColwidth / 2, RowHeight * 4 + tableBottomYCoord - 3, "Rev: ")
+				Drawing.WriteTextAlign(TA_CENTER, TA_TOP, nf + varColwidth / 2, RowHeight * 4 + tableBottomYCoord, nf + varColwidth / 2, RowHeight * 4 + tableBottomYCoord - 3, "Rev: ")
 			End If
 			If j = 2 Then
-				Drawing.WriteTextAlign(6, 0, nf + varColwidth / 2, RowHeight * 4 + tableBottomYCoord, nf + varColwidth / 2, RowHeight * 4 + tableBottomYCoord - 3, "Date: ")
+				Drawing.WriteTextAlign(TA_CENTER, TA_TOP, nf + varColwidth / 2, RowHeight * 4 + tableBottomYCoord, nf + varColwidth / 2, RowHeight * 4 + tableBottomYCoord - 3, "Date: ")
 			End If
 			If j = 3 Then
-				Drawing.WriteTextAlign(6, 0, nf + varColwidth, RowHeight * 4 + tableBottomYCoord, nf + varColwidth, RowHeight * 4 + tableBottomYCoord - 3, "Description")
+				Drawing.WriteTextAlign(TA_CENTER, TA_TOP, nf + varColwidth, RowHeight * 4 + tableBottomYCoord, nf + varColwidth, RowHeight * 4 + tableBottomYCoord - 3, "Description")
 			End If
 			If j = 5 Then
-				Drawing.WriteTextAlign(6, 0, nf + varColwidth / 2, RowHeight * 4 + tableBottomYCoord, nf + varColwidth / 2, RowHeight * 4 + tableBottomYCoord - 3, "Dwg.")
+				Drawing.WriteTextAlign(TA_CENTER, TA_TOP, nf + varColwidth / 2, RowHeight * 4 + tableBottomYCoord, nf + varColwidth / 2, RowHeight * 4 + tableBottomYCoord - 3, "Dwg.")
 			End If
 			If j = 6 Then
-				Drawing.WriteTextAlign(6, 0, nf + varColwidth / 2, RowHeight * 4 + tableBottomYCoord, nf + varColwidth / 2, RowHeight * 4 + tableBottomYCoord - 3, "Chk.")
+				Drawing.WriteTextAlign(TA_CENTER, TA_TOP, nf + varColwidth / 2, RowHeight * 4 + tableBottomYCoord, nf + varColwidth / 2, RowHeight * 4 + tableBottomYCoord - 3, "Chk.")
 			End If
 			If j = 7 Then
-				Drawing.WriteTextAlign(6, 0, nf + varColwidth / 2, RowHeight * 4 + tableBottomYCoord, nf + varColwidth / 2, RowHeight * 4 + tableBottomYCoord - 3, "Appd.")
+				Drawing.WriteTextAlign(TA_CENTER, TA_TOP, nf + varColwidth / 2, RowHeight * 4 + tableBottomYCoord, nf + varColwidth / 2, RowHeight * 4 + tableBottomYCoord - 3, "Appd.")
 			End If
 		Next j
 
-		Drawing.WriteTextAlign(0, 0, tableLeftXcoord + 5, RowHeight * 5 + tableBottomYCoord, tableLeftXcoord + 5, RowHeight * 5 + tableBottomYCoord - 3, "Scale:")
-		Drawing.WriteTextAlign(0, 0, tableLeftXcoord + 5, RowHeight * 14 + tableBottomYCoord, tableLeftXcoord + 5, RowHeight * 14 + tableBottomYCoord - 3, "Notes:")
+		Drawing.WriteTextAlign(TA_LEFT, TA_TOP, tableLeftXcoord + 5, RowHeight * 5 + tableBottomYCoord, tableLeftXcoord + 5, RowHeight * 5 + tableBottomYCoord - 3, "Scale:")
+		Drawing.WriteTextAlign(TA_LEFT, TA_TOP, tableLeftXcoord + 5, RowHeight * 14 + tableBottomYCoord, tableLeftXcoord + 5, RowHeight * 14 + tableBottomYCoord - 3, "Notes:")
 
 		jj = 1
 		' At most 8 notes are written, from row 13 down to row 6. An empty list writes none.
 		For jj = 1 To Min((8), ACDrawing.Notes.Count)
-			Drawing.WriteTextAlign(0, 0, tableLeftXcoord + 5, RowHeight * (14 - jj) + tableBottomYCoord, tableLeftXcoord + 5, RowHeight * (14 - jj) + tableBottomYCoord - 3, ACDrawing.Notes(jj - 1))
+			Drawing.WriteTextAlign(TA_LEFT, TA_TOP, tableLeftXcoord + 5, RowHeight * (14 - jj) + tableBottomYCoord, tableLeftXcoord + 5, RowHeight * (14 - jj) + tableBottomYCoord - 3, ACDrawing.Notes(jj - 1))
 		Next
 
 		Drawing.ObjectDelete(Holder)
@@ -153,7 +153,7 @@ Partial Module Drawings
 
 		Drawing.DrawLine(rightHalfLeftXcoord + varColwidth * 3, tableBottomYCoord, rightHalfLeftXcoord + varColwidth * 3, RowHeight * 4 + tableBottomYCoord)
 		' The year comes from the current date, not from the header fields.
-		Drawing.WriteTextAlign(0, 0, rightHalfLeftXcoord + 5, RowHeight * 4 + tableBottomYCoord, rightHalfLeftXcoord + 5, RowHeight * 4 + tableBottomYCoord - 3, "ASME VIII-1 " & Date.Today.Year.ToString())
+		Drawing.WriteTextAlign(TA_LEFT, TA_TOP, rightHalfLeftXcoord + 5, RowHeight * 4 + tableBottomYCoord, rightHalfLeftXcoord + 5, RowHeight * 4 + tableBottomYCoord - 3, "ASME VIII-1 " & Date.Today.Year.ToString())
 
 		Drawing.DrawLine(rightHalfLeftXcoord + varColwidth * 3, RowHeight * 2 + tableBottomYCoord, tableRightXcoord, RowHeight * 2 + tableBottomYCoord)
 		Drawing.DrawLine(rightHalfLeftXcoord + varColwidth * 3, RowHeight * 4 + tableBottomYCoord, tableRightXcoord, RowHeight * 4 + tableBottomYCoord)
@@ -164,17 +164,17 @@ Partial Module Drawings
 
 		Holder = CreateAndSelectFontSize(Drawing, fontSize * 1.5, 0)
 		Drawing.ObjectSelect(Holder)
-		Drawing.WriteTextAlign(0, 6, rightHalfLeftXcoord + varColwidth * 3 + 15, RowHeight * 3 + tableBottomYCoord, rightHalfLeftXcoord + varColwidth * 3 + 15, RowHeight * 3 + tableBottomYCoord, "Setting Plan")
+		Drawing.WriteTextAlign(TA_LEFT, TA_CENTER, rightHalfLeftXcoord + varColwidth * 3 + 15, RowHeight * 3 + tableBottomYCoord, rightHalfLeftXcoord + varColwidth * 3 + 15, RowHeight * 3 + tableBottomYCoord, "Setting Plan")
 		Drawing.ObjectDelete(Holder)
 
 
 		Holder = CreateAndSelectFontSize(Drawing, fontSize, 0)
 		Drawing.ObjectSelect(Holder)
-		Drawing.WriteTextAlign(0, 0, rightHalfLeftXcoord + varColwidth * 3 + 5, RowHeight * 2 + tableBottomYCoord, rightHalfLeftXcoord + varColwidth * 3 + 5, RowHeight * 2 + tableBottomYCoord - 3, "Dwg No.:")
+		Drawing.WriteTextAlign(TA_LEFT, TA_TOP, rightHalfLeftXcoord + varColwidth * 3 + 5, RowHeight * 2 + tableBottomYCoord, rightHalfLeftXcoord + varColwidth * 3 + 5, RowHeight * 2 + tableBottomYCoord - 3, "Dwg No.:")
 		' Left returns the whole field when it is shorter than 20 characters, so an empty s1 still
 		' gives " 1".
-		Drawing.WriteTextAlign(0, 0, rightHalfLeftXcoord + varColwidth * 3 + 15, RowHeight * 1 + tableBottomYCoord, rightHalfLeftXcoord + varColwidth * 3 + 15, RowHeight * 1 + tableBottomYCoord - 3, Left(s1, 20) & " 1")
-		Drawing.WriteTextAlign(0, 0, rightHalfLeftXcoord + varColwidth * 7.35 + 2, RowHeight * 2 + tableBottomYCoord, rightHalfLeftXcoord + varColwidth * 7.35 + 2, RowHeight * 2 + tableBottomYCoord - 3, "Rev:")
+		Drawing.WriteTextAlign(TA_LEFT, TA_TOP, rightHalfLeftXcoord + varColwidth * 3 + 15, RowHeight * 1 + tableBottomYCoord, rightHalfLeftXcoord + varColwidth * 3 + 15, RowHeight * 1 + tableBottomYCoord - 3, Left(s1, 20) & " 1")
+		Drawing.WriteTextAlign(TA_LEFT, TA_TOP, rightHalfLeftXcoord + varColwidth * 7.35 + 2, RowHeight * 2 + tableBottomYCoord, rightHalfLeftXcoord + varColwidth * 7.35 + 2, RowHeight * 2 + tableBottomYCoord - 3, "Rev:")
 		Drawing.ObjectDelete(Holder)
 
 		Dim LogoBlock As Single = rightHalfLeftXcoord + (RowHeight * 0.15) 'converted from delta twips to inches
@@ -202,7 +202,7 @@ Partial Module Drawings
 				' scale pass 32767, which overflows.
 				Holder = CreateAndSelectFontSize(Drawing, fontSize * 3 * dFactor, 0)
 				Drawing.ObjectSelect(Holder)
-				Drawing.WriteTextAlign(6, 6, textCenter, yNotes, textCenter, yNotes, s2)
+				Drawing.WriteTextAlign(TA_CENTER, TA_CENTER, textCenter, yNotes, textCenter, yNotes, s2)
 				Drawing.ObjectDelete(Holder)
 			ElseIf String.IsNullOrEmpty(s3) Or String.IsNullOrEmpty(s4) Then
 				' When only s4 is filled it is moved into s3, so one branch draws either second
@@ -210,24 +210,24 @@ Partial Module Drawings
 				If String.IsNullOrEmpty(s3) Then s3 = s4
 				Holder = CreateAndSelectFontSize(Drawing, fontSize * 2.5 * dFactor, 0)
 				Drawing.ObjectSelect(Holder)
-				Drawing.WriteTextAlign(6, 6, textCenter, yNotes + RowHeight * 0.75, textCenter, yNotes + RowHeight * 0.75, s2)
+				Drawing.WriteTextAlign(TA_CENTER, TA_CENTER, textCenter, yNotes + RowHeight * 0.75, textCenter, yNotes + RowHeight * 0.75, s2)
 				Drawing.ObjectDelete(Holder)
 				Holder = CreateAndSelectFontSize(Drawing, fontSize * 1.75 * dFactor, 0)
 				Drawing.ObjectSelect(Holder)
-				Drawing.WriteTextAlign(6, 6, textCenter, yNotes - RowHeight * 0.5, textCenter, yNotes - RowHeight * 0.5, s3)
+				Drawing.WriteTextAlign(TA_CENTER, TA_CENTER, textCenter, yNotes - RowHeight * 0.5, textCenter, yNotes - RowHeight * 0.5, s3)
 				Drawing.ObjectDelete(Holder)
 			Else
 				Holder = CreateAndSelectFontSize(Drawing, fontSize * 2.25 * dFactor, 0)
 				Drawing.ObjectSelect(Holder)
-				Drawing.WriteTextAlign(6, 8, textCenter, yNotes + RowHeight * 0.25, textCenter, yNotes + RowHeight * 0.25, s2)
+				Drawing.WriteTextAlign(TA_CENTER, TA_BOTTOM, textCenter, yNotes + RowHeight * 0.25, textCenter, yNotes + RowHeight * 0.25, s2)
 				Drawing.ObjectDelete(Holder)
 				Holder = CreateAndSelectFontSize(Drawing, fontSize * 1.75 * dFactor, 0)
 				Drawing.ObjectSelect(Holder)
-				Drawing.WriteTextAlign(6, 8, textCenter, yNotes - RowHeight * 0.75, textCenter, yNotes - RowHeight * 0.75, s3)
+				Drawing.WriteTextAlign(TA_CENTER, TA_BOTTOM, textCenter, yNotes - RowHeight * 0.75, textCenter, yNotes - RowHeight * 0.75, s3)
 				Drawing.ObjectDelete(Holder)
 				Holder = CreateAndSelectFontSize(Drawing, fontSize * 1.25 * dFactor, 0)
 				Drawing.ObjectSelect(Holder)
-				Drawing.WriteTextAlign(6, 8, textCenter, yNotes - RowHeight * 1.5, textCenter, yNotes - RowHeight * 1.5, s4)
+				Drawing.WriteTextAlign(TA_CENTER, TA_BOTTOM, textCenter, yNotes - RowHeight * 1.5, textCenter, yNotes - RowHeight * 1.5, s4)
 				Drawing.ObjectDelete(Holder)
 			End If
 		End If
@@ -238,11 +238,11 @@ Partial Module Drawings
 
 		' TitleHeadings needs at least five entries. Entry 0 goes in the top row (14) and entry 4
 		' in row 10, each cut to 70 characters.
-		Drawing.WriteTextAlign(0, 0, rightHalfLeftXcoord + 15, RowHeight * 10 + tableBottomYCoord, rightHalfLeftXcoord + 15, RowHeight * 10 + tableBottomYCoord - 3, Left(RowTextList(4), 70))
-		Drawing.WriteTextAlign(0, 0, rightHalfLeftXcoord + 15, RowHeight * 11 + tableBottomYCoord, rightHalfLeftXcoord + 15, RowHeight * 11 + tableBottomYCoord - 3, Left(RowTextList(3), 70))
-		Drawing.WriteTextAlign(0, 0, rightHalfLeftXcoord + 15, RowHeight * 12 + tableBottomYCoord, rightHalfLeftXcoord + 15, RowHeight * 12 + tableBottomYCoord - 3, Left(RowTextList(2), 70))
-		Drawing.WriteTextAlign(0, 0, rightHalfLeftXcoord + 15, RowHeight * 13 + tableBottomYCoord, rightHalfLeftXcoord + 15, RowHeight * 13 + tableBottomYCoord - 3, Left(RowTextList(1), 70))
-		Drawing.WriteTextAlign(0, 0, rightHalfLeftXcoord + 15, RowHeight * 14 + tableBottomYCoord, rightHalfLeftXcoord + 15, RowHeight * 14 + tableBottomYCoord - 3, Left(RowTextList(0), 70))
+		Drawing.WriteTextAlign(TA_LEFT, TA_TOP, rightHalfLeftXcoord + 15, RowHeight * 10 + tableBottomYCoord, rightHalfLeftXcoord + 15, RowHeight * 10 + tableBottomYCoord - 3, Left(RowTextList(4), 70))
+		Drawing.WriteTextAlign(TA_LEFT, TA_TOP, rightHalfLeftXcoord + 15, RowHeight * 11 + tableBottomYCoord, rightHalfLeftXcoord + 15, RowHeight * 11 + tableBottomYCoord - 3, Left(RowTextList(3), 70))
+		Drawing.WriteTextAlign(TA_LEFT, TA_TOP, rightHalfLeftXcoord + 15, RowHeight * 12 + tableBottomYCoord, rightHalfLeftXcoord + 15, RowHeight * 12 + tableBottomYCoord - 3, Left(RowTextList(2), 70))
+		Drawing.WriteTextAlign(TA_LEFT, TA_TOP, rightHalfLeftXcoord + 15, RowHeight * 13 + tableBottomYCoord, rightHalfLeftXcoord + 15, RowHeight * 13 + tableBottomYCoord - 3, Left(RowTextList(1), 70))
+		Drawing.WriteTextAlign(TA_LEFT, TA_TOP, rightHalfLeftXcoord + 15, RowHeight * 14 + tableBottomYCoord, rightHalfLeftXcoord + 15, RowHeight * 14 + tableBottomYCoord - 3, Left(RowTextList(0), 70))
 
 		Drawing.ObjectDelete(Holder)
 	End Sub
@@ -292,7 +292,7 @@ Partial Module Drawings
 			' Every "%1" in the configured text is replaced by the bay count. Text without "%1" is
 			' drawn unchanged.
 			MLine = Replace(MLine, "%1", CStr(Dataset.Drawings.NumberOfBaysPerUnit))
-			.WriteTextAlign(0, 8, M1X, M1Y, M2X, M2Y, MLine) 'this is a fixed number set in the FICE source
+			.WriteTextAlign(TA_LEFT, TA_BOTTOM, M1X, M1Y, M2X, M2Y, MLine) 'this is a fixed number set in the FICE source
 			.ObjectDelete(CInt(Holder))
 		End With
 	End Sub

@@ -41,8 +41,8 @@ Partial Module Drawings
     Private fDfXcLg(8, 4), fDfYcLg(8, 4), fDfZcLg(8, 4) As Single
     Private fDfXcHdI(8), fDfYcHdI(8), fDfZcHdI(8) As Single
     Private fDfXcHdO(8), fDfYcHdO(8), fDfZcHdO(8) As Single
-    Private fDfXcNzI(5), fDfYcNzI(3), fDfZcNzI(3) As Single
-    Private fDfXcNzO(5), fDfYcNzO(3), fDfZcNzO(3) As Single
+    Private fDfXcNzI(G_iNz), fDfYcNzI(3), fDfZcNzI(3) As Single
+    Private fDfXcNzO(G_iNz), fDfYcNzO(3), fDfZcNzO(3) As Single
     Private fDfXcPn(8), fDfYcPn(8), fDfZcPn(8) As Single
     Private fXdWwByWr(2), fDfXcWwFa(4), fDfYcWwFa(4), fDfZcWwFa(4) As Single
     Private fZdWwFaWr(2) As Single
