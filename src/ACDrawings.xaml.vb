@@ -1489,8 +1489,6 @@ Partial Public Class ACDrawings
                                                Optional ByRef TMarg As Object = Nothing,
                                                Optional ByRef BMarg As Object = Nothing) As Integer
 
-        Dim I As Integer
-
         Dim XL1 As Single, XR1 As Single, YT1 As Single, YB1 As Single
         ' Only LMarg is tested. When it is Nothing all four margins stay 0. When it is given, the
         ' other three are converted from Object as well.
@@ -1503,10 +1501,9 @@ Partial Public Class ACDrawings
             XR1 = RMarg
         End If
 
-        I = hMf
         ' Plays the picture from the last successful Display. It uses the inverse of the aspect
         ' ratio recorded there.
-        Drawing.PlayRectangularPictureToPrinterDeviceContext(hdcPrint, XL1, XR1, YT1, YB1, I, 1 / OldAspectRatio)
+        Drawing.PlayRectangularPictureToPrinterDeviceContext(hdcPrint, XL1, XR1, YT1, YB1, hMf, 1 / OldAspectRatio)
     End Function
 
 #End Region
@@ -1522,16 +1519,12 @@ Partial Public Class ACDrawings
     '
     Public Function Copy(ByRef hWnd As Integer) As Integer
 
-        Dim lRet As Integer = 0
-
         'load the image and put it in the clipboard in
         'enhanced metafile format
 
-        lRet = Drawing.ClipboardCopyRectangularPicture(Diagram, ghmf, hWnd)
-
         ' Returns whatever the library copy call reports, together with the picture handle it was
         ' given.
-        Copy = lRet
+        Copy = Drawing.ClipboardCopyRectangularPicture(Diagram, ghmf, hWnd)
     End Function
 
     '##########################################################################################
@@ -1616,7 +1609,6 @@ Partial Public Class ACDrawings
 
 
     Public Function Display() As Integer
-        Dim iFile As Integer
         Dim x As Single
         Dim y As Single
         Dim x1 As Single
@@ -1705,8 +1697,7 @@ Partial Public Class ACDrawings
             ghmf = Nothing
         Else
             'Close metafile and create placeable metafile
-            iFile = Drawing.CloseFile()
-            ghmf = iFile
+            ghmf = Drawing.CloseFile()
             ACDrawings_Paint(Me, New System.EventArgs())
             Diagram.AutoRedraw = True
             ' OldAspectRatio is recorded only after the file is closed. The print paths divide by

@@ -13,8 +13,7 @@ Partial Module Drawings
         Dim fPi As Single
         fPi = 3.142857
 
-        Dim o As EDRDraw : o = Drawing
-        hBr = o.BrushCreate(lCl)
+        hBr = Drawing.BrushCreate(lCl)
         ' mCurrentUnit holds the bay index set by sb_MHeaders; bays 3 and 4 get the grey pen only
         ' in a simplified drawing.
         If mSimplifyDrawing And (mCurrentUnit = 3 Or mCurrentUnit = 4) Then
@@ -22,8 +21,8 @@ Partial Module Drawings
         Else
             hNw = hdcPen2
         End If
-        o.ObjectSelect(hBr)
-        o.ObjectSelect(hNw)
+        Drawing.ObjectSelect(hBr)
+        Drawing.ObjectSelect(hNw)
 
         Select Case sView
             Case "XY"
@@ -35,56 +34,54 @@ Partial Module Drawings
                         If fAnTu1 > -0.7 * fPi / 180 And fAnTu1 < 0.7 * fPi / 180 Then
                             ' X offsets are indexed by iK and Y or Z offsets by iI, so both arrays
                             ' must cover the bay and bundle counts.
-                            o.DrawLine((fXcSf1 + fDfXcNzI(iK)) - fDi / 2, fYcSf1 + fDfYcNzI(iI), (fXcSf1 + fDfXcNzI(iK)) + fDi / 2, fYcSf1 + fDfYcNzI(iI))
+                            Drawing.DrawLine((fXcSf1 + fDfXcNzI(iK)) - fDi / 2, fYcSf1 + fDfYcNzI(iI), (fXcSf1 + fDfXcNzI(iK)) + fDi / 2, fYcSf1 + fDfYcNzI(iI))
                         Else
-                            o.DrawEllipse(0, fDi / 2, fDi / 2 * Sin(fAnTu1), 0, 360, fXcSf1 + fDfXcNzI(iK), fYcSf1 + fDfYcNzI(iI))
+                            Drawing.DrawEllipse(0, fDi / 2, fDi / 2 * Sin(fAnTu1), 0, 360, fXcSf1 + fDfXcNzI(iK), fYcSf1 + fDfYcNzI(iI))
                         End If
                     Else
                         ' Here the minor axis uses Cos, which nearly vanishes close to 90, so that
                         ' band is drawn as a line.
                         If (fAnTu1 + Dataset.InletNozzleOrientation) > 89.3 * fPi / 180 And (fAnTu1 + Dataset.InletNozzleOrientation) < 90.7 * fPi / 180 Then
-                            o.DrawLine((fXcSf1 + fDfXcNzI(iK)) - fDi / 2, fYcSf1 + fDfYcNzI(iI), (fXcSf1 + fDfXcNzI(iK)) + fDi / 2, fYcSf1 + fDfYcNzI(iI))
+                            Drawing.DrawLine((fXcSf1 + fDfXcNzI(iK)) - fDi / 2, fYcSf1 + fDfYcNzI(iI), (fXcSf1 + fDfXcNzI(iK)) + fDi / 2, fYcSf1 + fDfYcNzI(iI))
                         Else
-                            o.DrawEllipse(0, fDi / 2, fDi / 2 * Cos(fAnTu1 + Dataset.InletNozzleOrientation), 0, 360, fXcSf1 + fDfXcNzI(iK), fYcSf1 + fDfYcNzI(iI))
+                            Drawing.DrawEllipse(0, fDi / 2, fDi / 2 * Cos(fAnTu1 + Dataset.InletNozzleOrientation), 0, 360, fXcSf1 + fDfXcNzI(iK), fYcSf1 + fDfYcNzI(iI))
                         End If
                     End If
                 Else
                     If iI = 1 Then
                         If fAnTu1 > -0.7 * fPi / 180 And fAnTu1 < 0.7 * fPi / 180 Then
-                            o.DrawLine((fXcSf1 + fDfXcNzO(iK)) - fDi / 2, fYcSf1 + fDfYcNzO(iI), (fXcSf1 + fDfXcNzO(iK)) + fDi / 2, fYcSf1 + fDfYcNzO(iI))
+                            Drawing.DrawLine((fXcSf1 + fDfXcNzO(iK)) - fDi / 2, fYcSf1 + fDfYcNzO(iI), (fXcSf1 + fDfXcNzO(iK)) + fDi / 2, fYcSf1 + fDfYcNzO(iI))
                         Else
-                            o.DrawEllipse(0, fDi / 2, fDi / 2 * Sin(fAnTu1), 0, 360, fXcSf1 + fDfXcNzO(iK), fYcSf1 + fDfYcNzO(iI))
+                            Drawing.DrawEllipse(0, fDi / 2, fDi / 2 * Sin(fAnTu1), 0, 360, fXcSf1 + fDfXcNzO(iK), fYcSf1 + fDfYcNzO(iI))
                         End If
                     Else
                         ' The outlet nozzle tests the band around -90 instead of +90.
                         If (fAnTu1 + Dataset.OutletNozzleOrientation) < -89.3 * fPi / 180 And (fAnTu1 + Dataset.OutletNozzleOrientation) > -90.7 * fPi / 180 Then
-                            o.DrawLine((fXcSf1 + fDfXcNzO(iK)) - fDi / 2, fYcSf1 + fDfYcNzO(iI), (fXcSf1 + fDfXcNzO(iK)) + fDi / 2, fYcSf1 + fDfYcNzO(iI))
+                            Drawing.DrawLine((fXcSf1 + fDfXcNzO(iK)) - fDi / 2, fYcSf1 + fDfYcNzO(iI), (fXcSf1 + fDfXcNzO(iK)) + fDi / 2, fYcSf1 + fDfYcNzO(iI))
                         Else
-                            o.DrawEllipse(0, fDi / 2, fDi / 2 * Cos(fAnTu1 + Dataset.OutletNozzleOrientation), 0, 360, fXcSf1 + fDfXcNzO(iK), fYcSf1 + fDfYcNzO(iI))
+                            Drawing.DrawEllipse(0, fDi / 2, fDi / 2 * Cos(fAnTu1 + Dataset.OutletNozzleOrientation), 0, 360, fXcSf1 + fDfXcNzO(iK), fYcSf1 + fDfYcNzO(iI))
                         End If
                     End If
                 End If
             Case "XZ"
                 If sEqp = "NzI" Then
                     If iI = 1 Then
-                        o.DrawEllipse(0, fDi / 2, fDi / 2 * Cos(fAnTu1), 0, 360, fXcSf1 + fDfXcNzI(iK), fZcSf1 + fDfZcNzI(iI))
+                        Drawing.DrawEllipse(0, fDi / 2, fDi / 2 * Cos(fAnTu1), 0, 360, fXcSf1 + fDfXcNzI(iK), fZcSf1 + fDfZcNzI(iI))
                     Else
-                        o.DrawEllipse(0, fDi / 2, fDi / 2 * Sin(fAnTu1 + Dataset.InletNozzleOrientation), 0, 360, fXcSf1 + fDfXcNzI(iK), fZcSf1 + fDfZcNzI(iI))
+                        Drawing.DrawEllipse(0, fDi / 2, fDi / 2 * Sin(fAnTu1 + Dataset.InletNozzleOrientation), 0, 360, fXcSf1 + fDfXcNzI(iK), fZcSf1 + fDfZcNzI(iI))
                     End If
                 Else
                     If iI = 1 Then
-                        o.DrawEllipse(0, fDi / 2, fDi / 2 * Cos(fAnTu1), 0, 360, fXcSf1 + fDfXcNzO(iK), fZcSf1 + fDfZcNzO(iI))
+                        Drawing.DrawEllipse(0, fDi / 2, fDi / 2 * Cos(fAnTu1), 0, 360, fXcSf1 + fDfXcNzO(iK), fZcSf1 + fDfZcNzO(iI))
                     Else
-                        o.DrawEllipse(0, fDi / 2, fDi / 2 * Sin(fAnTu1 + Dataset.OutletNozzleOrientation), 0, 360, fXcSf1 + fDfXcNzO(iK), fZcSf1 + fDfZcNzO(iI))
+                        Drawing.DrawEllipse(0, fDi / 2, fDi / 2 * Sin(fAnTu1 + Dataset.OutletNozzleOrientation), 0, 360, fXcSf1 + fDfXcNzO(iK), fZcSf1 + fDfZcNzO(iI))
                     End If
                 End If
         End Select
 
         ' Only the brush made here is deleted; the pens are module-level handles reused on each
         ' call.
-        o.ObjectDelete(hBr)
-
-        o = Nothing
+        Drawing.ObjectDelete(hBr)
     End Sub
 
     Private Sub sb_MHeaders(ByRef Drawing As EDRDraw, ByRef Dataset As Dataset, ByRef sView As Object, ByRef sEqp As Object)

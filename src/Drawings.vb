@@ -146,10 +146,6 @@ Partial Module Drawings
         ' 0.001746. Tilt angles below it count as level.
         fPi = 3.142857
 
-        'Set Ptr to Drawing object itself (to make code in converted code more readable)
-        Dim Draw As EDRDraw
-        Draw = Drawing
-
         fAnSf = Dataset.SideFrameAngle
         ' fAnTu1 is the side frame angle plus the drainage angle. It is compared below against
         ' thresholds worked out in radians.
@@ -196,19 +192,19 @@ Partial Module Drawings
         ' Every sb_I routine above, ending with sb_IMinMax, must run before this point, because
         ' sb_IPictureScale below scales from their results.
         If sMetaFileName = Nothing Then
-            hdcMeta = Draw.CreateFile
+            hdcMeta = Drawing.CreateFile
         Else
-            Draw.drawingType = 1
-            hdcMeta = Draw.CreateFile(sMetaFileName)
+            Drawing.drawingType = 1
+            hdcMeta = Drawing.CreateFile(sMetaFileName)
         End If
 
         ' hdcPen0 is created and deleted only in UnitFront. UnitPlan never touches it.
-        hdcPen0 = Draw.PenCreate(0, 1, RGB(255, 255, 255))    'used for erasing objects
-        hdcPen1 = Draw.PenCreate(0, 1, RGB(0, 0, 0))
-        hdcPen2 = Draw.PenCreate(0, 2, RGB(0, 0, 0))
-        hdcPenGrey = Draw.PenCreate(4, 1, RGB(128, 128, 128)) 'used to denote extended boundary of tube
+        hdcPen0 = Drawing.PenCreate(0, 1, RGB(255, 255, 255))    'used for erasing objects
+        hdcPen1 = Drawing.PenCreate(0, 1, RGB(0, 0, 0))
+        hdcPen2 = Drawing.PenCreate(0, 2, RGB(0, 0, 0))
+        hdcPenGrey = Drawing.PenCreate(4, 1, RGB(128, 128, 128)) 'used to denote extended boundary of tube
         ' hdcPen2, the two-unit black pen, is the pen in use when drawing starts.
-        Draw.ObjectSelect(hdcPen2)
+        Drawing.ObjectSelect(hdcPen2)
 
         'FIND OUT IF PICTURE SHOULD BE SCALED TO HEIGHT AND/OR WIDTH OF
         'CONTROL
@@ -330,18 +326,16 @@ Partial Module Drawings
         ' drawingType goes back to 0 to undo the 1 set when it was opened. With no name, the
         ' handle from CreateFile is returned.
         If Not (sMetaFileName = Nothing) Then
-            hdcMeta = Draw.CloseFile
-            Draw.drawingType = 0
+            hdcMeta = Drawing.CloseFile
+            Drawing.drawingType = 0
         End If
 
         ' The pens are deleted only after the metafile is closed, once nothing more is drawn with
         ' them.
-        Draw.ObjectDelete(hdcPen0)
-        Draw.ObjectDelete(hdcPen1)
-        Draw.ObjectDelete(hdcPen2)
-        Draw.ObjectDelete(hdcPenGrey)
-
-        Draw = Nothing
+        Drawing.ObjectDelete(hdcPen0)
+        Drawing.ObjectDelete(hdcPen1)
+        Drawing.ObjectDelete(hdcPen2)
+        Drawing.ObjectDelete(hdcPenGrey)
 
         UnitFront = hdcMeta
     End Function
