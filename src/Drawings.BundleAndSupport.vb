@@ -37,7 +37,7 @@ Partial Module Drawings
                     ' one trailing bundle clearance, plus the bay clearance. E.g. width 10, bundle
                     ' clearance 1, 2 bundles, bay clearance 3: bay 2 bundle 2 starts at offset 11
                     ' + 24 = 35.
-                    fXcSf1 = Dataset.OriginOffsetX + CType(iJ - 1, Single) * (fXdSfW + Dataset.BundleToBundleClearance) + CType(iI - 1, Single) * (Dataset.NumberOfBundlesPerBay * (fXdSfW + Dataset.BundleToBundleClearance) - Dataset.BundleToBundleClearance + Dataset.BayToBayClearance)
+                    fXcSf1 = Dataset.OriginOffsetX + (iJ - 1) * (fXdSfW + Dataset.BundleToBundleClearance) + (iI - 1) * (Dataset.NumberOfBundlesPerBay * (fXdSfW + Dataset.BundleToBundleClearance) - Dataset.BundleToBundleClearance + Dataset.BayToBayClearance)
 
                     ' Bundle Left
                     If fAnTu1 < -0.1 * dbPi / 180 Then
@@ -95,7 +95,7 @@ Partial Module Drawings
                     ' Bundles X positions
                     For iJ = 1 To Dataset.NumberOfBundlesPerBay
 
-                        fXcSf1 = Dataset.OriginOffsetX + CType(iJ - 1, Single) * (fXdSfW + Dataset.BundleToBundleClearance) + CType(iI - 1, Single) * (Dataset.NumberOfBundlesPerBay * (fXdSfW + Dataset.BundleToBundleClearance) - Dataset.BundleToBundleClearance + Dataset.BayToBayClearance)
+                        fXcSf1 = Dataset.OriginOffsetX + (iJ - 1) * (fXdSfW + Dataset.BundleToBundleClearance) + (iI - 1) * (Dataset.NumberOfBundlesPerBay * (fXdSfW + Dataset.BundleToBundleClearance) - Dataset.BundleToBundleClearance + Dataset.BayToBayClearance)
 
                         ' upwind part of bundle
                         ' Bundle Left
@@ -190,7 +190,7 @@ Partial Module Drawings
                     End If
 
                     ' Start X of the bay, the same as the bundle formula with the first bundle.
-                    fXcSf1 = Dataset.OriginOffsetX + CType(iIBay - 1, Single) * (Dataset.NumberOfBundlesPerBay * (fXdSfW + Dataset.BundleToBundleClearance) - Dataset.BundleToBundleClearance + Dataset.BayToBayClearance)
+                    fXcSf1 = Dataset.OriginOffsetX + (iIBay - 1) * (Dataset.NumberOfBundlesPerBay * (fXdSfW + Dataset.BundleToBundleClearance) - Dataset.BundleToBundleClearance + Dataset.BayToBayClearance)
 
                     For iI = 1 To 2 ' Main and Secondary Beams
 
@@ -222,7 +222,7 @@ Partial Module Drawings
                         Drawing.ObjectSelect(hdcPen1)
                     End If
 
-                    fXcSf1 = Dataset.OriginOffsetX + CType(iIBay - 1, Single) * (Dataset.NumberOfBundlesPerBay * (fXdSfW + Dataset.BundleToBundleClearance) - Dataset.BundleToBundleClearance + Dataset.BayToBayClearance)
+                    fXcSf1 = Dataset.OriginOffsetX + (iIBay - 1) * (Dataset.NumberOfBundlesPerBay * (fXdSfW + Dataset.BundleToBundleClearance) - Dataset.BundleToBundleClearance + Dataset.BayToBayClearance)
 
                     ' The first bay draws its own column 1 beam; after that, column 1 beams are
                     ' replaced by the shared one.

@@ -18,7 +18,7 @@ Partial Module Drawings
 
         With Drawing
             If .DXF Then
-                .DXFTextHeight = CSng(0.5 * fDlDmUn * 0.6#)
+                .DXFTextHeight = 0.5 * fDlDmUn * 0.6#
                 .DXFTextRot = 0.0#
             Else
                 Size = .CharSize(CShort(fDlDmUn * 0.6#), 0)
@@ -113,7 +113,7 @@ Partial Module Drawings
 
         With Drawing
             If .DXF Then
-                .DXFTextHeight = CSng(0.5 * fDlDmUn * 0.6#)
+                .DXFTextHeight = 0.5 * fDlDmUn * 0.6#
                 .DXFTextRot = 90.0#
             Else
                 Size = .CharSize(CShort(fDlDmUn * 0.6#), 90)
@@ -233,26 +233,26 @@ Partial Module Drawings
 
         If fAn = 0 Then Exit Sub
 
-        fLIJ = CSng(Sqrt(fX ^ 2 + fY ^ 2))
+        fLIJ = Sqrt(fX ^ 2 + fY ^ 2)
         If fY = 0 And fX > 0 Then
             fFi = 0.0#
         ElseIf fY = 0 And fX < 0 Then
             fFi = fPi
         ElseIf fY > 0 And fX = 0 Then
-            fFi = CSng(fPi / 2.0#)
+            fFi = fPi / 2.0#
         ElseIf fY < 0 And fX = 0 Then
-            fFi = CSng(3.0# * fPi / 2.0#)
+            fFi = 3.0# * fPi / 2.0#
         Else
             ' Atan only covers -90 to 90 degrees, so points with X below zero are shifted half a
             ' turn.
             If fX < 0 Then
-                fFi = CSng(Atan(fY / fX) + fPi)
+                fFi = Atan(fY / fX) + fPi
             Else
-                fFi = CSng(Atan(fY / fX))
+                fFi = Atan(fY / fX)
             End If
         End If
         ' fAn is in radians and is added to the polar angle.
-        fFi = CSng(fFi + fAn)
+        fFi = fFi + fAn
         fX = fLIJ * Cos(fFi)
         fY = fLIJ * Sin(fFi)
 

@@ -93,56 +93,56 @@ Partial Module Drawings
         ' The flange circle is tilted by fAnSf, so half its diameter projects by sin in Y and cos
         ' in Z. Math.Sin and Math.Cos take radians. Example: flange 0.4 at angle 0 adds nothing in
         ' Y and ±0.2 in Z.
-        fYc = CSng(fDfYcNzI(3) - (Dataset.InletNozzleFlangeDiameter / 2 * Math.Sin(fAnSf)))
+        fYc = fDfYcNzI(3) - (Dataset.InletNozzleFlangeDiameter / 2 * Math.Sin(fAnSf))
         If (fYc < fYcUnMn) Then
             fYcUnMn = fYc
         End If
         If (fYc > fYcUnMx) Then
             fYcUnMx = fYc
         End If
-        fYc = CSng(fDfYcNzI(3) + (Dataset.InletNozzleFlangeDiameter / 2 * Math.Sin(fAnSf)))
+        fYc = fDfYcNzI(3) + (Dataset.InletNozzleFlangeDiameter / 2 * Math.Sin(fAnSf))
         If (fYc < fYcUnMn) Then
             fYcUnMn = fYc
         End If
         If (fYc > fYcUnMx) Then
             fYcUnMx = fYc
         End If
-        fZc = CSng(fDfZcNzI(3) - (Dataset.InletNozzleFlangeDiameter / 2 * Math.Cos(fAnSf)))
+        fZc = fDfZcNzI(3) - (Dataset.InletNozzleFlangeDiameter / 2 * Math.Cos(fAnSf))
         If (fZc < fZcUnMn) Then
             fZcUnMn = fZc
         End If
         If (fZc > fZcUnMx) Then
             fZcUnMx = fZc
         End If
-        fZc = CSng(fDfZcNzI(3) + (Dataset.InletNozzleFlangeDiameter / 2 * Math.Cos(fAnSf)))
+        fZc = fDfZcNzI(3) + (Dataset.InletNozzleFlangeDiameter / 2 * Math.Cos(fAnSf))
         If (fZc < fZcUnMn) Then
             fZcUnMn = fZc
         End If
         If (fZc > fZcUnMx) Then
             fZcUnMx = fZc
         End If
-        fYc = CSng(fDfYcNzO(3) - (Dataset.OutletNozzleFlangeDiameter / 2 * Math.Sin(fAnSf)))
+        fYc = fDfYcNzO(3) - (Dataset.OutletNozzleFlangeDiameter / 2 * Math.Sin(fAnSf))
         If (fYc < fYcUnMn) Then
             fYcUnMn = fYc
         End If
         If (fYc > fYcUnMx) Then
             fYcUnMx = fYc
         End If
-        fYc = CSng(fDfYcNzO(3) + (Dataset.OutletNozzleFlangeDiameter / 2 * Math.Sin(fAnSf)))
+        fYc = fDfYcNzO(3) + (Dataset.OutletNozzleFlangeDiameter / 2 * Math.Sin(fAnSf))
         If (fYc < fYcUnMn) Then
             fYcUnMn = fYc
         End If
         If (fYc > fYcUnMx) Then
             fYcUnMx = fYc
         End If
-        fZc = CSng(fDfZcNzO(3) - (Dataset.OutletNozzleFlangeDiameter / 2 * Math.Cos(fAnSf)))
+        fZc = fDfZcNzO(3) - (Dataset.OutletNozzleFlangeDiameter / 2 * Math.Cos(fAnSf))
         If (fZc < fZcUnMn) Then
             fZcUnMn = fZc
         End If
         If (fZc > fZcUnMx) Then
             fZcUnMx = fZc
         End If
-        fZc = CSng(fDfZcNzO(3) + (Dataset.OutletNozzleFlangeDiameter / 2 * Math.Cos(fAnSf)))
+        fZc = fDfZcNzO(3) + (Dataset.OutletNozzleFlangeDiameter / 2 * Math.Cos(fAnSf))
         If (fZc < fZcUnMn) Then
             fZcUnMn = fZc
         End If
@@ -172,7 +172,7 @@ Partial Module Drawings
                         End If
                     ElseIf Dataset.FanMotorOrientation = EDRFanMotorOrientation.Back Then
                         If fDfYcFm(1, 2) + (Dataset.FanMotorDiameter / 2) > fYcUnMx Then
-                            fYcUnMx = CSng(fDfYcFm(1, 2) + (Dataset.FanMotorDiameter / 2))
+                            fYcUnMx = fDfYcFm(1, 2) + (Dataset.FanMotorDiameter / 2)
                         End If
                     Else
                         If (fDfYcFm(1, 3) > fYcUnMx) Then

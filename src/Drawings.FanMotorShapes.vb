@@ -26,7 +26,7 @@ Partial Module Drawings
         With Drawing
             ' A new brush is created on every call. It stays selected through all branches and is
             ' released only at the end.
-            lHDC1 = .BrushCreate(CInt(lClFm))
+            lHDC1 = .BrushCreate(lClFm)
             ' Grey applies only in simplified mode and only for inch or millimetre units. Every
             ' other unit keeps hdcPen1.
             If (mSimplifyDrawing And (mCurrentUnit = Units.Inch Or mCurrentUnit = Units.Millimeter)) Then

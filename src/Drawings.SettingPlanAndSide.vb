@@ -70,7 +70,7 @@ Partial Module Drawings
                 hdcMeta = .CreateFile()
             Else
                 .drawingType = 1 'EMF
-                hdcMeta = .CreateFile(CType(sMetaFileName, String))
+                hdcMeta = .CreateFile(sMetaFileName)
             End If
             ' The pens are created for each call and deleted before returning. Pen 0 is white.
             hdcPen0 = .PenCreate(0, 1, RGB(255, 255, 255))
@@ -297,7 +297,7 @@ Partial Module Drawings
             hdcMeta = Drawing.CreateFile()
         Else
             Drawing.drawingType = 1 'EMF
-            hdcMeta = Drawing.CreateFile(CType(sMetaFileName, String))
+            hdcMeta = Drawing.CreateFile(sMetaFileName)
         End If
 
         hdcPen0 = Drawing.PenCreate(0, 1, RGB(255, 255, 255))

@@ -269,7 +269,7 @@ Partial Module Drawings
 		Dim M1Y As Single
 		Dim M2Y As Single
 		Dim varTextHeight As Single
-		Dim Holder As Long
+		Dim Holder As Integer
 		Dim MLine As String
 
 		If (mSimplifyDrawing = False) Then
@@ -287,13 +287,13 @@ Partial Module Drawings
 		With Drawing
 
 			Holder = .CharSize(FontHeight, 0)
-			.ObjectSelect(CInt(Holder))
+			.ObjectSelect(Holder)
 			MLine = ACDrawing.SimplifyDrawingText
 			' Every "%1" in the configured text is replaced by the bay count. Text without "%1" is
 			' drawn unchanged.
 			MLine = Replace(MLine, "%1", CStr(Dataset.Drawings.NumberOfBaysPerUnit))
 			.WriteTextAlign(TA_LEFT, TA_BOTTOM, M1X, M1Y, M2X, M2Y, MLine) 'this is a fixed number set in the FICE source
-			.ObjectDelete(CInt(Holder))
+			.ObjectDelete(Holder)
 		End With
 	End Sub
 
