@@ -851,7 +851,7 @@ Partial Public Class ACDrawings
 
     Private Drawing As EDRDraw
 
-    Private Dataset_Renamed As Dataset
+    Private m_Dataset As Dataset
 
 
     Private ZoomedRight As Single
@@ -1589,13 +1589,13 @@ Partial Public Class ACDrawings
             Case eACDisplayType.acdtPlan
                 ' Uses the control's own Width and Height rather than the diagram client rectangle
                 ' used by Display. The returned extents are discarded.
-                iRet = Drawings.UnitPlan(Me, Drawing, gsMetaFileName, Dataset_Renamed, CSng(Me.Width), CSng(Me.Height), False, 0, 0, "", x1, x2, y1, y2)    'Save As DXF using moved origin at Left Top corner
+                iRet = Drawings.UnitPlan(Me, Drawing, gsMetaFileName, m_Dataset, CSng(Me.Width), CSng(Me.Height), False, 0, 0, "", x1, x2, y1, y2)    'Save As DXF using moved origin at Left Top corner
             Case eACDisplayType.acdtFront
-                iRet = Drawings.UnitFront(Me, Drawing, gsMetaFileName, Dataset_Renamed, CSng(Me.Width), CSng(Me.Height), False, 0, 0, "", x1, x2, y1, y2)    'Save As DXF using moved origin at Left Top corner
+                iRet = Drawings.UnitFront(Me, Drawing, gsMetaFileName, m_Dataset, CSng(Me.Width), CSng(Me.Height), False, 0, 0, "", x1, x2, y1, y2)    'Save As DXF using moved origin at Left Top corner
             Case eACDisplayType.acdtSide
-                iRet = Drawings.UnitSide(Me, Drawing, gsMetaFileName, Dataset_Renamed, CSng(Me.Width), CSng(Me.Height), False, 0, 0, "", x1, x2, y1, y2)    'Save As DXF using moved origin at Left Top corner
+                iRet = Drawings.UnitSide(Me, Drawing, gsMetaFileName, m_Dataset, CSng(Me.Width), CSng(Me.Height), False, 0, 0, "", x1, x2, y1, y2)    'Save As DXF using moved origin at Left Top corner
             Case eACDisplayType.acdtUnit
-                iRet = Drawings.UnitSettingPlan(Me, Drawing, gsMetaFileName, Dataset_Renamed, CSng(Me.Width), CSng(Me.Height), False, 0, 0, "", x1, x2, y1, y2)    'Save As DXF using moved origin at Left Top corner
+                iRet = Drawings.UnitSettingPlan(Me, Drawing, gsMetaFileName, m_Dataset, CSng(Me.Width), CSng(Me.Height), False, 0, 0, "", x1, x2, y1, y2)    'Save As DXF using moved origin at Left Top corner
         End Select
 
         ' This reset must run after the drawing call. Leaving DXF set would send later screen
@@ -1650,7 +1650,7 @@ Partial Public Class ACDrawings
         ' also be positive. When no walkways are requested, the spacing is not checked. When the
         ' test fails, gsLeft, gsTop, gsXSize and gsYSize keep the extents of the last view that
         ' was drawn.
-        If Dataset_Renamed.BundleType <> -30000 And
+        If m_Dataset.BundleType <> -30000 And
                     (m_FanType <> 3 And
                    m_FrameType <> 1 And m_EquipType <> 2 And
                    (m_MaxRailingPostSpacing > 0 Or Not bDraw)) Then
@@ -1659,16 +1659,16 @@ Partial Public Class ACDrawings
             Select Case m_DisplayType
 
                 Case eACDisplayType.acdtPlan
-                    iDX = Drawings.UnitPlan(Me, Drawing, gsMetaFileName, Dataset_Renamed, Diagram.ClientRectangle.Width, Diagram.ClientRectangle.Height, False, 0, 0, "", x, x1, y, z)    'Do plan drawing
+                    iDX = Drawings.UnitPlan(Me, Drawing, gsMetaFileName, m_Dataset, Diagram.ClientRectangle.Width, Diagram.ClientRectangle.Height, False, 0, 0, "", x, x1, y, z)    'Do plan drawing
                     sngAspectRatio = 0.73913043478260874#
                 Case eACDisplayType.acdtFront
-                    iDX = Drawings.UnitFront(Me, Drawing, gsMetaFileName, Dataset_Renamed, Diagram.ClientRectangle.Width, Diagram.ClientRectangle.Height, False, 0, 0, "", x, x1, y, z)    'Do front drawing
+                    iDX = Drawings.UnitFront(Me, Drawing, gsMetaFileName, m_Dataset, Diagram.ClientRectangle.Width, Diagram.ClientRectangle.Height, False, 0, 0, "", x, x1, y, z)    'Do front drawing
                     sngAspectRatio = 0.73913043478260874#
                 Case eACDisplayType.acdtSide
-                    iDX = Drawings.UnitSide(Me, Drawing, gsMetaFileName, Dataset_Renamed, Diagram.ClientRectangle.Width, Diagram.ClientRectangle.Height, False, 0, 0, "", x, x1, y, z)    'Do side drawing
+                    iDX = Drawings.UnitSide(Me, Drawing, gsMetaFileName, m_Dataset, Diagram.ClientRectangle.Width, Diagram.ClientRectangle.Height, False, 0, 0, "", x, x1, y, z)    'Do side drawing
                     sngAspectRatio = 0.73913043478260874#
                 Case eACDisplayType.acdtUnit
-                    iDX = Drawings.UnitSettingPlan(Me, Drawing, gsMetaFileName, Dataset_Renamed, Diagram.ClientRectangle.Width, Diagram.ClientRectangle.Height, False, 0, 0, "", x, x1, y, z)
+                    iDX = Drawings.UnitSettingPlan(Me, Drawing, gsMetaFileName, m_Dataset, Diagram.ClientRectangle.Width, Diagram.ClientRectangle.Height, False, 0, 0, "", x, x1, y, z)
                     sngAspectRatio = 0.73913043478260874#
             End Select
 
@@ -1734,9 +1734,9 @@ Partial Public Class ACDrawings
         Diagram.BackColor = Colors.White
 
 
-        Dataset_Renamed = New Dataset()
+        m_Dataset = New Dataset()
         ' The dataset is linked back to this control before the defaults are loaded.
-        Dataset_Renamed.Drawings = Me
+        m_Dataset.Drawings = Me
         SetUpDefaults()
 
 
@@ -1795,7 +1795,7 @@ Partial Public Class ACDrawings
     Private Sub UserControl_Terminate()
 
         Drawing = Nothing
-        Dataset_Renamed = Nothing
+        m_Dataset = Nothing
     End Sub
 
     Private Sub RestoreDiagram()

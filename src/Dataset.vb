@@ -855,20 +855,20 @@ Friend Class Dataset
 		End Set
 	End Property
 	
-	Private Sub Class_Initialize_Renamed()
+	Private Sub Class_Initialize()
 		' Default scale for all lengths until Fact is set. Without it m_Fact would be 0, and every
 		' scaled length would read as 0.
 		m_Fact = 100
 	End Sub
 	Public Sub New()
-		Class_Initialize_Renamed()
+		Class_Initialize()
 	End Sub
 	
-	Private Sub Class_Terminate_Renamed()
+	Private Sub Class_Terminate()
 		m_Drawings = Nothing
 	End Sub
 	Protected Overrides Sub Finalize()
-		Class_Terminate_Renamed()
+		Class_Terminate()
 	End Sub
 	
 	Friend ReadOnly Property SimplifyDrawing() As Boolean

@@ -173,9 +173,9 @@ Partial Module Drawings
         Dim iI As Short
 
         ' Select Grey (if SimplifyDrawing) Or Black Pen
-        Dim lPrevBrush = Drawing.BrushCreate(lClLg)
+        Dim lLegBrush = Drawing.BrushCreate(lClLg)
         ' One brush serves every beam in this call and is released only at the end.
-        Drawing.ObjectSelect(lPrevBrush)
+        Drawing.ObjectSelect(lLegBrush)
 
         If sView = "XY" Then
             If Not Dataset.SharedSupports Then
@@ -324,7 +324,7 @@ Partial Module Drawings
         End If
 
         ' Releases the brush made at the start, on every view path.
-        Drawing.ObjectDelete(lPrevBrush)
+        Drawing.ObjectDelete(lLegBrush)
     End Sub
 
 End Module

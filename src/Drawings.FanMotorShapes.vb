@@ -20,13 +20,13 @@ Partial Module Drawings
         ' example, 1.5 * PI / 180 ≈ 0.02619 rad. Changing it shifts which branch an angle near a
         ' boundary takes.
         Dim PI As Single = 22 / 7 '180 degrees changed to radians
-        Dim lHDC1 As Integer
+        Dim l_hBrush As Integer
         Dim objPen As Integer
 
         With Drawing
             ' A new brush is created on every call. It stays selected through all branches and is
             ' released only at the end.
-            lHDC1 = .BrushCreate(lClFm)
+            l_hBrush = .BrushCreate(lClFm)
             ' Grey applies only in simplified mode and only for inch or millimetre units. Every
             ' other unit keeps hdcPen1.
             If (mSimplifyDrawing And (mCurrentUnit = Units.Inch Or mCurrentUnit = Units.Millimeter)) Then
@@ -35,7 +35,7 @@ Partial Module Drawings
                 objPen = hdcPen1
             End If
 
-            .ObjectSelect(lHDC1) 'For Deleting Bolts 
+            .ObjectSelect(l_hBrush) 'For Deleting Bolts 
             ' Side view applies within 1.5 degrees of 0, 180 or 360. There Sin(fAn) is near zero
             ' (Sin 1.5° ≈ 0.026), so the rotated ellipses would flatten to lines. Parts are drawn
             ' as outlines and bolts as true circles instead. Values below zero or above 2π also
@@ -252,7 +252,7 @@ Partial Module Drawings
 
             ' Each branch must fall through to this line. An early exit from the With block would
             ' leave the brush created above undeleted.
-            .ObjectDelete(lHDC1) 'For Deleting Bolts 
+            .ObjectDelete(l_hBrush) 'For Deleting Bolts 
         End With
 
     End Sub

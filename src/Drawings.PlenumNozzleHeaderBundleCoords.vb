@@ -183,8 +183,8 @@ Partial Module Drawings
         Dim val As Single
         Dim I As Short
         Dim OutXdNz As Single
-        Dim Sketch As String
-        Dim Heading As String
+        Dim sMsg As String
+        Dim sTitle As String
 
         PI = CSng(Math.PI)
 
@@ -199,22 +199,22 @@ Partial Module Drawings
         ' Dataset, so later calls see 90 deg and do not warn again. MsgBox blocks until it is
         ' dismissed.
         If Dataset.InletNozzleOrientation < (29 * PI / 180) Or Dataset.InletNozzleOrientation > (151 * PI / 180) Then
-            Sketch = "Inlet nozzle angles outside the range 30 to 150 deg" & vbCr & _
+            sMsg = "Inlet nozzle angles outside the range 30 to 150 deg" & vbCr & _
                 "have not been implemented." & vbCr & _
                 "An angle of 90 deg will be assumed."
-            Heading = "Exchanger Designer"
-            MsgBox(Sketch, MsgBoxStyle.Exclamation, Heading)
+            sTitle = "Exchanger Designer"
+            MsgBox(sMsg, MsgBoxStyle.Exclamation, sTitle)
             Dataset.InletNozzleOrientation = 90 * PI / 180
         End If
 
         ' Outlet angles must lie between about -151 and -29 deg; any other value becomes -90 deg
         ' in Dataset.
         If Dataset.OutletNozzleOrientation > (-29 * PI / 180) Or Dataset.OutletNozzleOrientation < (-151 * PI / 180) Then
-            Sketch = "Outlet nozzle angles outside the range -30 to -150 deg" & vbCr & _
+            sMsg = "Outlet nozzle angles outside the range -30 to -150 deg" & vbCr & _
                 "have not been implemented." & vbCr & _
                 "An angle of -90 deg will be assumed."
-            Heading = "Exchanger Designer"
-            MsgBox(Sketch, MsgBoxStyle.Exclamation, Heading)
+            sTitle = "Exchanger Designer"
+            MsgBox(sMsg, MsgBoxStyle.Exclamation, sTitle)
             Dataset.OutletNozzleOrientation = -90 * PI / 180
         End If
 
