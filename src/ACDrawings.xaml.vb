@@ -1660,16 +1660,16 @@ Partial Public Class ACDrawings
 
                 Case eACDisplayType.acdtPlan
                     iDX = Drawings.UnitPlan(Me, Drawing, gsMetaFileName, m_Dataset, Diagram.ClientRectangle.Width, Diagram.ClientRectangle.Height, False, 0, 0, "", x, x1, y, z)    'Do plan drawing
-                    sngAspectRatio = 0.73913043478260874#
+                    sngAspectRatio = PreferredAspectRatio
                 Case eACDisplayType.acdtFront
                     iDX = Drawings.UnitFront(Me, Drawing, gsMetaFileName, m_Dataset, Diagram.ClientRectangle.Width, Diagram.ClientRectangle.Height, False, 0, 0, "", x, x1, y, z)    'Do front drawing
-                    sngAspectRatio = 0.73913043478260874#
+                    sngAspectRatio = PreferredAspectRatio
                 Case eACDisplayType.acdtSide
                     iDX = Drawings.UnitSide(Me, Drawing, gsMetaFileName, m_Dataset, Diagram.ClientRectangle.Width, Diagram.ClientRectangle.Height, False, 0, 0, "", x, x1, y, z)    'Do side drawing
-                    sngAspectRatio = 0.73913043478260874#
+                    sngAspectRatio = PreferredAspectRatio
                 Case eACDisplayType.acdtUnit
                     iDX = Drawings.UnitSettingPlan(Me, Drawing, gsMetaFileName, m_Dataset, Diagram.ClientRectangle.Width, Diagram.ClientRectangle.Height, False, 0, 0, "", x, x1, y, z)
-                    sngAspectRatio = 0.73913043478260874#
+                    sngAspectRatio = PreferredAspectRatio
             End Select
 
             ' Called with TA_LEFT and TA_TOP (both 0) and empty text after each view is drawn.
